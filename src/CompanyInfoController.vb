@@ -19,12 +19,12 @@ Public Class CompanyInfoController
     End Function
     Public Function GetCompanyInfo(ByVal _companyid As Integer, _portalId As Integer) As IEnumerable(Of CompanyInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            GetCompanyInfo = ctx.ExecuteQuery(Of BWZip)(System.Data.CommandType.Text, "WHERE companyId = @0 AND portalId = @1", _companyid, _portalId)
+            GetCompanyInfo = ctx.ExecuteQuery(Of CompanyInfo)(System.Data.CommandType.Text, "WHERE companyId = @0 AND portalId = @1", _companyid, _portalId)
         End Using
     End Function
     Public Function GetCompanyInfoByCompanyId(ByVal _companyId As Integer) As IEnumerable(Of CompanyInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            GetCompanyInfoByCompanyId = ctx.ExecuteQuery(Of BWZip)(System.Data.CommandType.Text, "WHERE companyId = @0", _companyId)
+            GetCompanyInfoByCompanyId = ctx.ExecuteQuery(Of CompanyInfo)(System.Data.CommandType.Text, "WHERE companyId = @0", _companyId)
         End Using
     End Function
     Public Function GetCompanyInfos(_portalId As Integer) As IEnumerable(Of CompanyInfo)
@@ -32,7 +32,7 @@ Public Class CompanyInfoController
     End Function
     Public Function GetCompanyInfosByPortal(ByVal _portalId As Integer) As IEnumerable(Of CompanyInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            GetCompanyInfosByPortal = ctx.ExecuteQuery(Of BWZip)(System.Data.CommandType.Text, "WHERE portalId = @0", _portalId)
+            GetCompanyInfosByPortal = ctx.ExecuteQuery(Of CompanyInfo)(System.Data.CommandType.Text, "WHERE portalId = @0", _portalId)
         End Using
     End Function
 

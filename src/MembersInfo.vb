@@ -40,7 +40,7 @@ Public Class MembersInfo
 	''' This is exposed as a Boolean but kept as text. Setting True stores "True", and reading
 	''' converts that text back to a Boolean.
 	''' </summary>
-	Private _home As String
+	Private _home As String = "False"
 	Public Property home() As Boolean
 		Get
 			Return _home
@@ -55,7 +55,7 @@ Public Class MembersInfo
 	''' <summary>
 	''' This follows the same Boolean-over-text pattern as home.
 	''' </summary>
-	Private _fax As String
+	Private _fax As String = "False"
 	Public Property fax() As Boolean
 		Get
 			Return _fax
@@ -81,7 +81,7 @@ Public Class MembersInfo
 	''' <summary>
 	''' This follows the same Boolean-over-text pattern as home.
 	''' </summary>
-	Private _state_license As String
+	Private _state_license As String = "False"
 	Public Property state_license() As Boolean
 		Get
 			Return _state_license

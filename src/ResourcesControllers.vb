@@ -547,9 +547,7 @@ End Class
 <Scope("portalID")> _
 Public Class Alerts
 #Region "Private Members"
-    <IgnoreColumn()> _
     Private _toName As String
-    <IgnoreColumn()> _
     Private _fromName As String
     Private _alertID As Integer
     Private _PortalID As Integer
@@ -572,6 +570,7 @@ Public Class Alerts
 #End Region
 
 #Region "Public Properties"
+    <IgnoreColumn()> _
     Public Property ToName() As String
         Get
             Return _toName
@@ -580,6 +579,7 @@ Public Class Alerts
             _toName = value
         End Set
     End Property
+    <IgnoreColumn()> _
     Public Property FromName() As String
         Get
             Return _fromName
