@@ -13,7 +13,7 @@ Imports DotNetNuke.ComponentModel.DataAnnotations
 ''' Mapped to CYTEREL_Members_ZipCodeLink and cached for 20 minutes. The Scope attribute makes
 ''' Get(scopeValue) filter on CompanyID.
 ''' </summary>
-<TableName("CYTEREL_Members_ZipCodeLink"), PrimaryKey("zipdocdlinkID", AutoIncrement:=True)> _
+<TableName("CYTEREL_Members_ZipCodeLink"), PrimaryKey("zipcodelinkID", AutoIncrement:=True)> _
 <Cacheable("CYTEREL_Members_ZipCodeLink", CacheItemPriority.Normal, 20)> _
 <Scope("CompanyID")> _
 Public Class MembersZipCodeLink

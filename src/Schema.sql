@@ -166,3 +166,89 @@ CREATE TABLE `CYTEREL_Members` (
     `insurance_additioninfo` VARCHAR(255)
 );
 
+
+-- ZIP codes the site loads (reference data): Country is 'USA' or 'Canada'.
+CREATE TABLE `CYTEREL_ZipCodes` (
+    `Zip` VARCHAR(10),
+    `City` VARCHAR(255),
+    `County` VARCHAR(255),
+    `State` VARCHAR(255),
+    `Country` VARCHAR(255),
+    `Latitude` DOUBLE,
+    `Longitude` DOUBLE,
+    KEY (`Zip`)
+);
+
+CREATE TABLE `CYTEREL_Members_ZipCodeLink` (
+    `zipcodelinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `CompanyID` INT,
+    `memberTerritoryID` INT,
+    `zip` VARCHAR(10)
+);
+
+-- Member finders. A filter that is NULL, empty text or -1 (Null.NullInteger) is skipped.
+DELIMITER ;;
+
+CREATE PROCEDURE `_CYTEREL_members_GetByPortalID`(IN PortalId INT)
+SELECT m.* FROM CYTEREL_Members m JOIN CYTEREL_CompanyInfo c ON c.CompanyID = m.CompanyID
+WHERE IFNULL(PortalId, -1) = -1 OR c.PortalID = PortalId;;
+
+-- The code passes a company id under the name PortalId.
+CREATE PROCEDURE `_CYTEREL_members_GetOwner`(IN PortalId INT)
+SELECT m.* FROM CYTEREL_Members m
+WHERE m.BusinessRole = 'Owner' AND (IFNULL(PortalId, -1) = -1 OR m.CompanyID = PortalId);;
+
+CREATE PROCEDURE `_CYTEREL_members_GetByIsCYTERELIsActive`(IN IsCYTEREL BOOLEAN, IN IsActive BOOLEAN)
+SELECT m.* FROM CYTEREL_Members m JOIN CYTEREL_CompanyInfo c ON c.CompanyID = m.CompanyID
+WHERE (IsCYTEREL IS NULL OR c.IsCYTEREL = IsCYTEREL) AND (IsActive IS NULL OR m.IsActive = IsActive);;
+
+-- Distinct members with a ZIP code link to a ZIP of that country in that city, county and state.
+CREATE PROCEDURE `_CYTEREL_members_FindByCityCountyState`(IN pCountry VARCHAR(20), IN pCity VARCHAR(255), IN pCounty VARCHAR(255), IN pState VARCHAR(255))
+SELECT m.* FROM CYTEREL_Members m
+WHERE m.memberID IN (
+    SELECT l.memberID FROM CYTEREL_Members_ZipCodeLink l JOIN CYTEREL_ZipCodes z ON z.Zip = l.zip
+    WHERE z.Country = pCountry AND (IFNULL(pCity, '') = '' OR z.City = pCity)
+      AND (IFNULL(pCounty, '') = '' OR z.County = pCounty) AND (IFNULL(pState, '') = '' OR z.State = pState));;
+
+CREATE PROCEDURE `_CYTEREL_members_FindByCityCountyStateUSA`(IN City VARCHAR(255), IN County VARCHAR(255), IN State VARCHAR(255))
+CALL `_CYTEREL_members_FindByCityCountyState`('USA', City, County, State);;
+
+CREATE PROCEDURE `_CYTEREL_members_FindByCityCountyStateCanada`(IN City VARCHAR(255), IN County VARCHAR(255), IN State VARCHAR(255))
+CALL `_CYTEREL_members_FindByCityCountyState`('Canada', City, County, State);;
+
+-- Members whose own zip lies within pMiles miles (great-circle, Earth radius 3959 miles) of pZip, nearest first.
+CREATE PROCEDURE `_CYTEREL_members_FindClose`(IN pCountry VARCHAR(20), IN pZip VARCHAR(10), IN pMiles INT)
+SELECT m.* FROM (
+    SELECT m.memberID, 3959 * ACOS(LEAST(1, GREATEST(-1,
+        COS(RADIANS(o.Latitude)) * COS(RADIANS(z.Latitude)) * COS(RADIANS(z.Longitude - o.Longitude))
+        + SIN(RADIANS(o.Latitude)) * SIN(RADIANS(z.Latitude))))) AS miles
+    FROM CYTEREL_Members m
+    JOIN CYTEREL_ZipCodes z ON z.Zip = m.zip AND z.Country = pCountry
+    JOIN CYTEREL_ZipCodes o ON o.Zip = pZip AND o.Country = pCountry) d
+JOIN CYTEREL_Members m ON m.memberID = d.memberID
+WHERE IFNULL(pMiles, -1) = -1 OR d.miles <= pMiles
+ORDER BY d.miles;;
+
+CREATE PROCEDURE `_CYTEREL_members_FindCloseUSA`(IN Zip VARCHAR(10), IN Miles INT)
+CALL `_CYTEREL_members_FindClose`('USA', Zip, Miles);;
+
+CREATE PROCEDURE `_CYTEREL_members_FindCloseCanada`(IN Zip VARCHAR(10), IN Miles INT)
+CALL `_CYTEREL_members_FindClose`('Canada', Zip, Miles);;
+
+-- IsActive is text: 'True' or 'False' (or '1'/'0').
+CREATE PROCEDURE `_CYTEREL_members_FindFranchisee`(IN IsActive VARCHAR(10), IN Firstname VARCHAR(255), IN Lastname VARCHAR(255), IN Email VARCHAR(255), IN State VARCHAR(255))
+SELECT m.* FROM CYTEREL_Members m
+WHERE (IFNULL(IsActive, '') = '' OR m.IsActive = (IsActive IN ('True', '1')))
+  AND (IFNULL(Firstname, '') = '' OR m.firstname = Firstname)
+  AND (IFNULL(Lastname, '') = '' OR m.lastname = Lastname)
+  AND (IFNULL(Email, '') = '' OR m.email = Email)
+  AND (IFNULL(State, '') = '' OR m.state = State);;
+
+CREATE PROCEDURE `_CYTEREL_members_GetExpiredInsurance`(IN CurrentDate DATETIME)
+SELECT m.* FROM CYTEREL_Members m WHERE CurrentDate IS NULL OR m.insurance_expdate < CurrentDate;;
+
+CREATE PROCEDURE `_CYTEREL_members_CheckUserName`(IN Username VARCHAR(255))
+SELECT u.* FROM Users u WHERE IFNULL(Username, '') = '' OR u.Username = Username;;
+
+DELIMITER ;
