@@ -19,7 +19,7 @@ Public Class MembersCertifications
     Private _certDescription As String
     Private _picURL As String
     Private _certComment As String
-    Private _certVerification As String
+    Private _certVerification As String = "False"
 
     Public Property certID() As Integer
         Get
@@ -49,11 +49,11 @@ Public Class MembersCertifications
             _certName = value
         End Set
     End Property
-    Public Property certDescription() As Integer
+    Public Property certDescription() As String
         Get
             Return _certDescription
         End Get
-        Set(value As Integer)
+        Set(value As String)
             _certDescription = value
         End Set
     End Property

@@ -8,7 +8,7 @@ Imports DotNetNuke.Data
 ''' scoped by MemberID.
 ''' </summary>
 <TableName("CYTEREL_frachisee_changes")>
-<PrimaryKey("changeID", AutoIncrement:=True)>
+<PrimaryKey("changedID", AutoIncrement:=True)>
 <Cacheable("CYTERELFranchiseeChanges", CacheItemPriority.Normal, 20)>
 <Scope("MemberID")>
 Public Class FranchiseeChanges
@@ -56,11 +56,11 @@ Public Class FranchiseeChanges
             _memberID = value
         End Set
     End Property
-    Public Property PortalName As Integer
+    Public Property PortalName As String
         Get
             Return _PortalName
         End Get
-        Set(value As Integer)
+        Set(value As String)
             _PortalName = value
         End Set
     End Property

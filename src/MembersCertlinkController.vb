@@ -72,7 +72,7 @@ Public Class MembersCertlinkController
 		End Using
 
 	End Function
-	Public Function GetMembersCertlinksByCompanyIDDisplayIsApproved(ByVal _companyId As Integer, ByVal _display As Boolean, ByVal _isApproved As Boolean) As IEnumerable(Of MembersCertifications)
+	Public Function GetMembersCertlinksByCompanyIDDisplayIsApproved(ByVal _companyId As Integer, ByVal _display As Boolean, ByVal _isApproved As Boolean) As IEnumerable(Of MembersCertlink)
 
 		Using ctx As IDataContext = DataContext.Instance()
 
@@ -83,7 +83,7 @@ Public Class MembersCertlinkController
 
 	End Function
 
-	Public Function GetByCompanyIDDisplay(ByVal _companyId As Integer, ByVal _display As Boolean) As IEnumerable(Of MembersCertifications)
+	Public Function GetByCompanyIDDisplay(ByVal _companyId As Integer, ByVal _display As Boolean) As IEnumerable(Of MembersCertlink)
 
 		Using ctx As IDataContext = DataContext.Instance()
 
@@ -91,7 +91,7 @@ Public Class MembersCertlinkController
 		End Using
 
 	End Function
-	Public Function GetMembersCertlinksByCompanyIDIsApproved(ByVal _companyId As Integer, ByVal _isApproved As Boolean) As IEnumerable(Of MembersCertifications)
+	Public Function GetMembersCertlinksByCompanyIDIsApproved(ByVal _companyId As Integer, ByVal _isApproved As Boolean) As IEnumerable(Of MembersCertlink)
 
 		Using ctx As IDataContext = DataContext.Instance()
 

@@ -14,7 +14,7 @@ Imports DotNetNuke.ComponentModel.DataAnnotations
 ''' under the CYTEREL_MembersEmployees key. The Scope attribute makes Get(scopeValue) filter on
 ''' MemberID and keeps a separate cache entry for each member.
 ''' </summary>
-<TableName("CYTEREL_MembersEmployees"), PrimaryKey("membersEmployeesID", AutoIncrement:=True)> _
+<TableName("CYTEREL_MembersEmployees"), PrimaryKey("memberEmployeeID", AutoIncrement:=True)> _
 <Cacheable("CYTEREL_MembersEmployees", CacheItemPriority.Normal, 20)> _
 <Scope("MemberID")> _
 Public Class MembersEmployees

@@ -70,7 +70,7 @@ End Class
 Public Class MembersMembershipLinksController
     Public Function GetMembersMembershipLinksByMemberID(ByVal _memberId As Integer) As IEnumerable(Of MembersMembershipLinks)
         Using ctx As IDataContext = DataContext.Instance()
-            Return ctx.GetRepository(Of MembersMembershipLinks)().Get(Of Integer)(_memberId)
+            Return ctx.ExecuteQuery(Of MembersMembershipLinks)(CommandType.Text, "WHERE memberID = @0", _memberId)
         End Using
     End Function
     ''' <summary>

@@ -86,7 +86,7 @@ End Class
 ''' <summary>
 ''' Memberships are cached for 20 minutes under the CYTEREL_members key, scoped by memberID.
 ''' </summary>
-<TableName("CYTEREL_Members_Memberships"), PrimaryKey("memberID", AutoIncrement:=True)> _
+<TableName("CYTEREL_Members_Memberships"), PrimaryKey("membershipID", AutoIncrement:=True)> _
 <Cacheable("CYTEREL_members", CacheItemPriority.Normal, 20)> _
 <Scope("memberID")> _
 Public Class MembersMemberships
@@ -255,6 +255,7 @@ Public Class MembersMembershipsController
     End Sub
     Public Sub DeleteMembersMembershipsByMembershipID(ByVal t As Integer)
         Dim rep = Me.GetMembersMemberships(t)
+        Me.DeleteMembersMemberships(rep)
     End Sub
     Public Sub DeleteMembersMemberships(ByVal t As MembersMemberships)
         Using ctx As IDataContext = DataContext.Instance

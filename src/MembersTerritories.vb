@@ -1019,7 +1019,7 @@ Public Class MembersInsurance
 
 #Region "Public Properties"
 
-    Property MembersInsuranceID() As Integer
+    Property MemberInsuranceID() As Integer
         Get
             Return _memberInsuranceID
         End Get

@@ -1,6 +1,11 @@
 -- The module's own database (MariaDB): one table for each class's TableName, a column for each
 -- mapped property, named as the property. Loaded by stubs/setup after stubs/host.sql.
 
+-- A flag kept as text reads back '1' or '0', as SQL Server's bit does, whatever true text the code
+-- writes ("True", "1", "-1"); the flag triggers below call this.
+CREATE FUNCTION `to_bit`(v VARCHAR(10)) RETURNS CHAR(1) DETERMINISTIC
+RETURN CASE WHEN v IS NULL THEN NULL WHEN v IN ('True', '1', '-1') THEN '1' ELSE '0' END;
+
 -- Companies and members
 CREATE TABLE `CYTEREL_CompanyInfo` (
     `CompanyID` INT AUTO_INCREMENT PRIMARY KEY,
@@ -252,3 +257,174 @@ CREATE PROCEDURE `_CYTEREL_members_CheckUserName`(IN Username VARCHAR(255))
 SELECT u.* FROM Users u WHERE IFNULL(Username, '') = '' OR u.Username = Username;;
 
 DELIMITER ;
+
+-- Member details, certifications, memberships and the change log
+CREATE TABLE `CYTEREL_Members_Certifications_Categories` (
+    `certCategoryID` INT AUTO_INCREMENT PRIMARY KEY,
+    `categoryName` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Members_Certifications` (
+    `certID` INT AUTO_INCREMENT PRIMARY KEY,
+    `certCategoryID` INT,
+    `certName` VARCHAR(255),
+    `certDescription` VARCHAR(255),
+    `picURL` VARCHAR(255),
+    `certComment` VARCHAR(255),
+    `certVerification` BOOLEAN,
+    `CertificationCategoryId` INT AS (`certCategoryID`) VIRTUAL
+);
+
+CREATE TABLE `CYTEREL_frachisee_changes` (
+    `changedID` INT AUTO_INCREMENT PRIMARY KEY,
+    `DateChanged` DATETIME,
+    `memberID` INT,
+    `PortalName` VARCHAR(255),
+    `FranchiseeName` VARCHAR(255),
+    `ProfileSection` VARCHAR(255),
+    `Changes` TEXT
+);
+
+CREATE TABLE `CYTEREL_MembersAwards` (
+    `memberAwardID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `AwardName` VARCHAR(255),
+    `AwardDate` VARCHAR(255),
+    `UpdatedBy` INT,
+    `UpdatedDate` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Members_Certlink` (
+    `certlinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `CompanyID` INT,
+    `certID` INT,
+    `EffectiveDate` DATETIME,
+    `Title` VARCHAR(255),
+    `verificationURL` VARCHAR(255),
+    `display` VARCHAR(255),
+    `isApproved` BOOLEAN
+);
+
+CREATE TABLE `CYTEREL_MembersEmployees` (
+    `memberEmployeeID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `firstname` VARCHAR(255),
+    `lastname` VARCHAR(255),
+    `address` VARCHAR(255),
+    `city` VARCHAR(255),
+    `state` VARCHAR(255),
+    `zip` VARCHAR(255),
+    `phone` VARCHAR(255),
+    `cell` VARCHAR(255),
+    `email` VARCHAR(255),
+    `statelicense` VARCHAR(255),
+    `noncompetesigned` BOOLEAN,
+    `noncompetedate` DATETIME,
+    `imgURL` VARCHAR(255),
+    `insuranceproof` BOOLEAN,
+    `insurance_proof` BOOLEAN,
+    `insurance_startdate` DATETIME,
+    `insurance_expdate` DATETIME,
+    `insurance_genliability` VARCHAR(255),
+    `insurance_genaggregate` VARCHAR(255),
+    `insurance_prodcomp` VARCHAR(255),
+    `insurance_personalinjury` VARCHAR(255),
+    `insurance_eachoccur` VARCHAR(255),
+    `insurance_fire` VARCHAR(255),
+    `insurance_medical` VARCHAR(255),
+    `insurance_proffliability` VARCHAR(255),
+    `insurance_onfile` BOOLEAN,
+    `notes` TEXT,
+    `certifications` VARCHAR(255),
+    `updatedby` INT,
+    `updateddate` DATETIME
+);
+
+CREATE TABLE `CYTEREL_members_membershiplinks` (
+    `membershipLinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `membershipID` INT,
+    `CompanyID` INT,
+    `memberID` INT,
+    `number` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_members_services` (
+    `servicesID` INT AUTO_INCREMENT PRIMARY KEY,
+    `name` VARCHAR(255),
+    `description` TEXT,
+    `verification` VARCHAR(255),
+    `url` VARCHAR(255),
+    `notes` TEXT,
+    `image` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Members_Memberships` (
+    `membershipID` INT AUTO_INCREMENT PRIMARY KEY,
+    `name` VARCHAR(255),
+    `description` TEXT,
+    `verification` VARCHAR(255),
+    `url` VARCHAR(255),
+    `notes` TEXT,
+    `image` VARCHAR(255),
+    `number` VARCHAR(255),
+    `numberRequired` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_members_notes` (
+    `noteID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `CompanyID` INT,
+    `note` TEXT,
+    `IsNews` BOOLEAN,
+    `IsAlert` BOOLEAN,
+    `addedDate` DATETIME,
+    `addedBy` INT
+);
+
+CREATE TABLE `CYTEREL_Members_Pics` (
+    `MemberPicID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `PicURL` VARCHAR(255),
+    `PicName` VARCHAR(255),
+    `Updated_By` INT,
+    `Updated_Date` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Members_Insurance` (
+    `MemberInsuranceID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `Title` VARCHAR(255),
+    `StartDate` DATETIME,
+    `ExpirationDate` DATETIME,
+    `ProdComp` VARCHAR(255),
+    `PersonalInjury` VARCHAR(255),
+    `EachOccur` VARCHAR(255),
+    `Fire` VARCHAR(255),
+    `Medical` VARCHAR(255),
+    `Proffliability` VARCHAR(255),
+    `GenLiability` VARCHAR(255),
+    `GenAggregate` VARCHAR(255),
+    `OnFile` BOOLEAN,
+    `Updated_By` INT,
+    `Updated_Date` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Members_Programs` (
+    `MemberProgramID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `programName` VARCHAR(255),
+    `Updated_By` INT,
+    `Updated_Date` DATETIME
+);
+
+CREATE TRIGGER `CYTEREL_Members_Certlink_bi` BEFORE INSERT ON `CYTEREL_Members_Certlink`
+FOR EACH ROW SET NEW.display = to_bit(NEW.display);
+CREATE TRIGGER `CYTEREL_Members_Certlink_bu` BEFORE UPDATE ON `CYTEREL_Members_Certlink`
+FOR EACH ROW SET NEW.display = to_bit(NEW.display);
+
+-- The renewal list: per member, the term of the company's contract.
+CREATE VIEW `vw_CYTERELRenewalList` AS
+SELECT m.memberID, m.firstname, m.lastname, c.ContractDate AS contractdate, c.Renewal AS renewal,
+       CAST(c.Term AS SIGNED) AS term, m.IsActive AS isActive
+FROM CYTEREL_Members m JOIN CYTEREL_Members_Contracts c ON c.CompanyID = m.CompanyID;
