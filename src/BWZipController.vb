@@ -29,16 +29,14 @@ Public Class BWZipController
         End Using
     End Function
 
-    Public Function GetBWZipByBWZipID(ByVal _BWZipID As Boolean) As BWZip
+    Public Function GetBWZipByBWZipID(ByVal _BWZipID As Integer) As BWZip
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of BWZip) = ctx.GetRepository(Of BWZip)()
-            Dim b As IEnumerable(Of BWZip)
-            b = rep.Get(Of Boolean)(_BWZipID)
-            Return DirectCast(b, BWZip)
+            Return rep.GetById(Of Integer)(_BWZipID)
         End Using
     End Function
 
-    Public Function GetBWZipByCompanyID(ByVal _companyID As Boolean) As IEnumerable(Of BWZip)
+    Public Function GetBWZipByCompanyID(ByVal _companyID As Integer) As IEnumerable(Of BWZip)
         Using ctx As IDataContext = DataContext.Instance
             Dim b As IEnumerable(Of BWZip) = ctx.ExecuteQuery(Of BWZip)(CommandType.Text, "WHERE companyId = @0", _companyID)
             Return b
@@ -66,7 +64,7 @@ Public Class BWZipController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of BWZip) = ctx.GetRepository(Of BWZip)()
             Dim t As BWZip
-            t = rep.Get(Of Integer)(_BWZipId)
+            t = rep.GetById(Of Integer)(_BWZipId)
             rep.Delete(t)
         End Using
     End Sub

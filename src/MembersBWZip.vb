@@ -62,10 +62,10 @@ Public Class MembersbwZipController
         End Using
     End Function
 
-    Public Function GetMembersbwZipByBwZipID(_bwZipID As Boolean) As MembersBWZip
-        Dim t As IEnumerable(Of MembersBWZip)
+    Public Function GetMembersbwZipByBwZipID(_bwZipID As Integer) As MembersBWZip
+        Dim t As MembersBWZip
         Using ctx = DataContext.Instance()
-            t = ctx.GetRepository(Of MembersBWZip)().Get(Of Boolean)(_bwZipID)
+            t = ctx.GetRepository(Of MembersBWZip)().GetById(Of Integer)(_bwZipID)
         End Using
         Return t
     End Function

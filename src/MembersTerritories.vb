@@ -626,7 +626,7 @@ End Class
 ''' One member's territory contract, with dates, terms, fees and renewal and addendum tracking.
 ''' Money and rate fields are stored as text, so this layer enforces no numeric format or range.
 ''' </summary>
-<TableName("CYTEREL_Members_Territories"), PrimaryKey("MemberContractID", AutoIncrement:=True), Cacheable("MembersTerritories", System.Web.Caching.CacheItemPriority.Normal, 20), Scope("MCompanyID")> _
+<TableName("CYTEREL_Members_Territories"), PrimaryKey("MemberTerritoryID", AutoIncrement:=True), Cacheable("MembersTerritories", System.Web.Caching.CacheItemPriority.Normal, 20), Scope("MCompanyID")> _
 Public Class MembersTerritories
 #Region "Private Members"
     Private _memberTerritoryID As Integer
@@ -936,12 +936,13 @@ Public Class MembersTerritoriesController
         End Using
     End Function
 
-    Public Function GetMembersTerritoriessByMembersTerritoryId(ByVal _memberTerritoryId As Boolean) As IEnumerable(Of MembersTerritories)
-
-        Return GetMembersTerritories(_memberTerritoryId)
+    Public Function GetMembersTerritoriessByMembersTerritoryId(ByVal _memberTerritoryId As Integer) As IEnumerable(Of MembersTerritories)
+        Using ctx As IDataContext = DataContext.Instance()
+            Return ctx.ExecuteQuery(Of MembersTerritories)(CommandType.Text, "WHERE MemberTerritoryID = @0", _memberTerritoryId)
+        End Using
     End Function
 
-    Public Function GetMembersTerritoriessByCompanyId(ByVal _companyId As Boolean) As IEnumerable(Of MembersTerritories)
+    Public Function GetMembersTerritoriessByCompanyId(ByVal _companyId As Integer) As IEnumerable(Of MembersTerritories)
         Using ctx As IDataContext = DataContext.Instance()
             Return ctx.ExecuteQuery(Of MembersTerritories)(CommandType.Text, "WHERE CompanyID = @0", _companyId)
         End Using

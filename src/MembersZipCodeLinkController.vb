@@ -29,19 +29,17 @@ Public Class MembersZipCodeLinkController
         End Using
     End Function
 
-    Public Function GetMembersZipCodeLinkByMembersZipCodeLinkID(ByVal _membersZipCodeLinkID As Boolean) As MembersZipCodeLink
+    Public Function GetMembersZipCodeLinkByMembersZipCodeLinkID(ByVal _membersZipCodeLinkID As Integer) As MembersZipCodeLink
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of MembersZipCodeLink) = ctx.GetRepository(Of MembersZipCodeLink)()
-            Dim d As IEnumerable(Of MembersZipCodeLink)
-            d = rep.Get(Of Boolean)(_membersZipCodeLinkID)
-            Return DirectCast(d, MembersZipCodeLink)
+            Return rep.GetById(Of Integer)(_membersZipCodeLinkID)
         End Using
     End Function
 
     Public Function GetMembersZipCodeLinkByZipCode(ByVal _zip As String) As MembersZipCodeLink
         Using ctx As IDataContext = DataContext.Instance
             Dim d As IEnumerable(Of MembersZipCodeLink) = ctx.ExecuteQuery(Of MembersZipCodeLink)(CommandType.Text, "WHERE Zip = @0", _zip)
-            Return DirectCast(d, MembersZipCodeLink)
+            Return d.FirstOrDefault()
         End Using
     End Function
     Public Function GetByMemberTerritoryID(ByVal _memberTerritoryId As Integer) As IEnumerable(Of MembersZipCodeLink)
@@ -69,7 +67,7 @@ Public Class MembersZipCodeLinkController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of MembersZipCodeLink) = ctx.GetRepository(Of MembersZipCodeLink)()
             Dim t As MembersZipCodeLink
-            t = rep.Get(Of Integer)(_zipcodelinkID)
+            t = rep.GetById(Of Integer)(_zipcodelinkID)
             rep.Delete(t)
         End Using
     End Sub

@@ -428,3 +428,75 @@ CREATE VIEW `vw_CYTERELRenewalList` AS
 SELECT m.memberID, m.firstname, m.lastname, c.ContractDate AS contractdate, c.Renewal AS renewal,
        CAST(c.Term AS SIGNED) AS term, m.IsActive AS isActive
 FROM CYTEREL_Members m JOIN CYTEREL_Members_Contracts c ON c.CompanyID = m.CompanyID;
+
+-- Territories and their ZIP, state, county, map and services links (ZIP code links above)
+-- BWZip and MembersBWZip map this one table (CYTEREL_Members_BWZIP).
+CREATE TABLE `CYTEREL_members_bwzip` (
+    `bwZipID` INT AUTO_INCREMENT PRIMARY KEY,
+    `memberID` INT,
+    `CompanyID` INT,
+    `zip` VARCHAR(10)
+);
+
+CREATE TABLE `CYTEREL_members_statelink` (
+    `StateLinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `MemberTerritoryID` INT,
+    `CompanyID` INT,
+    `State` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_members_serviceslink` (
+    `ServicesLinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `servicesID` INT,
+    `MemberID` INT,
+    `CompanyID` INT,
+    `DateAdded` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Members_Mapink` (
+    `MapLinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `CompanyID` INT,
+    `MemberTerritoryID` INT,
+    `MapURL` VARCHAR(255),
+    `MapDescriptions` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Members_CountyLink` (
+    `CountyLinkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `CompanyID` INT,
+    `MemberTerritoryID` INT,
+    `County` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Members_Territories` (
+    `MemberTerritoryID` INT AUTO_INCREMENT PRIMARY KEY,
+    `MemberID` INT,
+    `CompanyID` INT,
+    `Title` VARCHAR(255),
+    `State` VARCHAR(255),
+    `County` VARCHAR(255),
+    `ContractDate` DATETIME,
+    `Term` VARCHAR(255),
+    `Renewal` DATETIME,
+    `RenewalSentDate` DATETIME,
+    `RenewalReceivedDate` DATETIME,
+    `Royalties1stYear` VARCHAR(255),
+    `Royalties2ndYear` VARCHAR(255),
+    `TransferFee` VARCHAR(255),
+    `TrainingAllowance` VARCHAR(255),
+    `TrainingAllowanceMax` VARCHAR(255),
+    `TrainingFee` VARCHAR(255),
+    `Addendum` VARCHAR(255),
+    `AddendumSentDate` DATETIME,
+    `AddendumReceivedDate` DATETIME,
+    `Notes` TEXT,
+    `UpdatedBy` INT,
+    `UpdatedDate` DATETIME,
+    `TmpState` VARCHAR(255),
+    `TmpCounty` VARCHAR(255),
+    `TmpPostal` VARCHAR(255)
+);
+
