@@ -94,24 +94,22 @@ Public Class StatesController
         End Using
     End Function
 
-    Public Function GetStatesByStatesID(ByVal _StateID As Boolean) As States
+    Public Function GetStatesByStatesID(ByVal _StateID As Integer) As States
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of States) = ctx.GetRepository(Of States)()
-            Dim s As IEnumerable(Of States)
-            s = rep.Get(Of Boolean)(_StateID)
-            Return DirectCast(s, States)
+            Return rep.GetById(Of Integer)(_StateID)
         End Using
     End Function
-    Public Function GetStatesByCountry(ByVal _country As String) As States
+    Public Function GetStatesByCountry(ByVal _country As String) As IEnumerable(Of States)
         Using ctx As IDataContext = DataContext.Instance
             Dim s As IEnumerable(Of States) = ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Country = @0", _country)
-            Return DirectCast(s, States)
+            Return s
         End Using
     End Function
     Public Function GetStatesByAbbr(ByVal _abbr As String) As States
         Using ctx As IDataContext = DataContext.Instance
             Dim s As IEnumerable(Of States) = ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Abbr = @0", _abbr)
-            Return DirectCast(s, States)
+            Return s.FirstOrDefault()
         End Using
     End Function
 
@@ -136,7 +134,7 @@ Public Class StatesController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of States) = ctx.GetRepository(Of States)()
             Dim t As States
-            t = rep.Get(Of Integer)(_stateID)
+            t = rep.GetById(Of Integer)(_stateID)
             rep.Delete(t)
         End Using
     End Sub

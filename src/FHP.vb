@@ -14,6 +14,7 @@ Imports System.Data.SqlClient
 <Scope("fhpID")>
 Public Class FHP
     Public Property fhpID As Integer
+    Public Property PortalID As Integer
     Public Property hpTitle As String
     Public Property hpText As String
 End Class
@@ -40,7 +41,7 @@ Public Class FHPController
     ''' </summary>
     Public Function GetFHPByPortalID(_portalID As Integer) As IEnumerable(Of FHP)
         Using ctx As IDataContext = DataContext.Instance()
-            Return ctx.ExecuteQuery(Of BWZip)(System.Data.CommandType.Text, "WHERE portalId = @0", _portalID)
+            Return ctx.ExecuteQuery(Of FHP)(System.Data.CommandType.Text, "WHERE portalId = @0", _portalID)
         End Using
     End Function
 

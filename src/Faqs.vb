@@ -207,7 +207,7 @@ Public Class FaqsController
             Dim arrParams(1) As Object
             arrParams(0) = New SqlParameter("@SourcePortalID", _sourcePortal)
             arrParams(1) = New SqlParameter("@DestinationPortalID", _destinationPortalId)
-            Dim ret As IEnumerable(Of Faqs) = ctx.ExecuteQuery(Of Alerts)(CommandType.StoredProcedure, "_CYTEREL_alerts_GetAlerts", arrParams)
+            Dim ret As IEnumerable(Of Faqs) = ctx.ExecuteQuery(Of Faqs)(CommandType.StoredProcedure, "_CYTEREL_faqs_CopyFaqs", arrParams)
         End Using
     End Sub
     Public Sub CreateFaqs(t As Faqs)

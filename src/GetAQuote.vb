@@ -55,10 +55,10 @@ Public Class GetAQuoteController
         End Using
     End Function
 
-    Public Function GetGetAQuoteByQuoteID(_quoteID As Boolean) As GetAQuote
+    Public Function GetGetAQuoteByQuoteID(_quoteID As Integer) As GetAQuote
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of GetAQuote) = ctx.GetRepository(Of GetAQuote)()
-            Return rep.Get(_quoteID)
+            Return rep.GetById(_quoteID)
         End Using
     End Function
     ''' <summary>

@@ -21,7 +21,7 @@ Public Class LinksController
 
 	End Function
 
-	Public Function GetLinks(ByVal _linkCategoryID As Integer, _portalId As Integer) As Links
+	Public Function GetLinks(ByVal _linkCategoryID As Integer, _portalId As Integer) As IEnumerable(Of Links)
 
 		Using ctx As IDataContext = DataContext.Instance()
 
@@ -52,7 +52,7 @@ Public Class LinksController
 	End Function
 
 
-	Public Function GetLinksByIsApproved(ByVal _isApproved As Boolean) As Links
+	Public Function GetLinksByIsApproved(ByVal _isApproved As Boolean) As IEnumerable(Of Links)
 
 		Using ctx As IDataContext = DataContext.Instance()
 

@@ -123,7 +123,7 @@ Public Class NewsController
 
 		Dim _News As IEnumerable(Of News)
            Using ctx As IDataContext = DataContext.Instance()
-               _News = ctx.GetRepository(Of News)()
+               _News = ctx.GetRepository(Of News)().Get()
            End Using
 
            Return _News
@@ -134,7 +134,7 @@ Public Class NewsController
            Dim _News As News
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of News)()
-               _News = rep.Get(_newsId)
+               _News = rep.GetById(_newsId)
            End Using
 
            Return DirectCast(_News, News)
@@ -162,9 +162,9 @@ Public Class NewsController
            Return _News
        End Function
        Public Function GetNewsByNewsID(_newsId As Integer) As News
-		Dim _News As IEnumerable(Of News)
+		Dim _News As News
 		Using ctx As IDataContext = DataContext.Instance()
-			_News = ctx.GetRepository(Of News)().Get(_newsId)
+			_News = ctx.GetRepository(Of News)().GetById(_newsId)
 		End Using
 
            Return DirectCast(_News, News)
@@ -206,7 +206,7 @@ Public Class NewsController
 		' Try/Finally releases the context even when Get or Delete throws.
 		Try
 			Dim rep = ctx.GetRepository(Of News)()
-			_News = rep.Get(_newsID)
+			_News = rep.GetById(_newsID)
 			rep.Delete(_News)
 		Finally
 			If (ctx IsNot Nothing) Then

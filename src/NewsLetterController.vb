@@ -15,10 +15,10 @@ Public Class NewsLetterController
             GetNewsLetterAll = ctx.GetRepository(Of Newsletter)().Get()
         End Using
     End Function
-    Public Function GetNewsLetterByNewsLetterID(ByVal _newsletterID As Boolean) As Newsletter
+    Public Function GetNewsLetterByNewsLetterID(ByVal _newsletterID As Integer) As Newsletter
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep = ctx.GetRepository(Of Newsletter)
-            GetNewsLetterByNewsLetterID = rep.Get(_newsletterID)
+            GetNewsLetterByNewsLetterID = rep.GetById(_newsletterID)
         End Using
     End Function
     ''' <summary>

@@ -500,3 +500,201 @@ CREATE TABLE `CYTEREL_Members_Territories` (
     `TmpPostal` VARCHAR(255)
 );
 
+
+-- Site content: alerts, module content, FAQs, links, news, newsletters, home page texts, states, quotes
+CREATE TABLE `CYTEREL_Content` (
+    `ModuleID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `currentContent` TEXT,
+    `newContent` TEXT,
+    `currentTeaser` TEXT,
+    `newTeaser` TEXT,
+    `needsApproval` BOOLEAN,
+    `notes` TEXT,
+    `submittedByID` INT,
+    `submittedByDate` DATETIME NULL,
+    `updatedByID` INT,
+    `updatedByDate` DATETIME NULL,
+    `approvedByID` INT,
+    `approvedByDate` DATETIME NULL,
+    `needsApprovalId` BOOLEAN AS (`needsApproval`) VIRTUAL
+);
+
+CREATE TABLE `CYTEREL_States` (
+    `stateID` INT AUTO_INCREMENT PRIMARY KEY,
+    `abbr` VARCHAR(255),
+    `name` VARCHAR(255),
+    `country` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_FHP` (
+    `fhpID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `hpTitle` VARCHAR(255),
+    `hpText` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Faqs` (
+    `faqID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ModuleID` INT,
+    `PortalID` INT,
+    `isApproved` INT,
+    `Question` VARCHAR(255),
+    `Answer` TEXT,
+    `newQuestion` VARCHAR(255),
+    `newAnswer` TEXT,
+    `lastUpdatedBy` INT,
+    `lastUpdatedDate` DATETIME,
+    `lastApprovedBy` INT,
+    `lastApprovedDate` DATETIME,
+    `sentBy` INT AS (`lastUpdatedBy`) VIRTUAL
+);
+
+CREATE TABLE `CYTEREL_GetAQuote` (
+    `quoteID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ModuleID` INT,
+    `PortalID` INT,
+    `name` VARCHAR(255),
+    `address` VARCHAR(255),
+    `city` VARCHAR(255),
+    `state` VARCHAR(255),
+    `zip` VARCHAR(255),
+    `email` VARCHAR(255),
+    `workphone` VARCHAR(255),
+    `homephone` VARCHAR(255),
+    `homestate` VARCHAR(255),
+    `comments` TEXT,
+    `ddate` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Link_Categories` (
+    `linkCategoryID` INT AUTO_INCREMENT PRIMARY KEY,
+    `Category` VARCHAR(255)
+);
+
+CREATE TABLE `CYTEREL_Links` (
+    `linkID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ModuleID` INT,
+    `PortalID` INT,
+    `linkCategoryID` INT,
+    `linkTitle` VARCHAR(255),
+    `isApproved` BOOLEAN,
+    `linkURL` VARCHAR(255),
+    `newTitle` VARCHAR(255),
+    `newULR` VARCHAR(255),
+    `lastUpdatedBy` INT,
+    `lastUpdatedDate` DATETIME,
+    `lastApprovedBy` INT,
+    `lastApprovedDate` DATETIME
+);
+
+CREATE TABLE `CYTEREL_News` (
+    `newsID` INT AUTO_INCREMENT PRIMARY KEY,
+    `moduleID` INT,
+    `portalID` INT,
+    `title` VARCHAR(255),
+    `description` TEXT,
+    `teaser` VARCHAR(255),
+    `displaydate` DATETIME,
+    `enddate` DATETIME,
+    `postedDate` DATETIME,
+    `postedBy` INT
+);
+
+CREATE TABLE `CYTEREL_Newsletter` (
+    `newsLetterID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `ModuleID` INT,
+    `isCYTEREL` BOOLEAN,
+    `newsletterTitle` VARCHAR(255),
+    `newsletterDescription` TEXT,
+    `newsletterDate` DATETIME,
+    `newsletterContent` TEXT,
+    `newsletterAContent` TEXT,
+    `newsLetterADate` DATETIME,
+    `newsletterAtitle` VARCHAR(255),
+    `newsLetterBContent` TEXT,
+    `newsLetterBDate` DATETIME,
+    `newsLetterBtitle` VARCHAR(255),
+    `newsLetterCContent` TEXT,
+    `newsLetterCDate` DATETIME,
+    `newsLetterCtitle` VARCHAR(255),
+    `newsLetterDContent` TEXT,
+    `newsLetterDDate` DATETIME,
+    `newsLetterDtitle` VARCHAR(255),
+    `newsUpdatedDate` DATETIME,
+    `newsUpdatedBy` INT
+);
+
+CREATE TABLE `CYTEREL_Alerts` (
+    `alertID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `UserID` INT,
+    `Archived` BOOLEAN,
+    `ArchivedBy` INT,
+    `AlertDate` DATETIME,
+    `Subject` VARCHAR(255),
+    `Body` TEXT,
+    `Type` VARCHAR(255),
+    `SentDate` DATETIME,
+    `SentBy` INT
+);
+
+-- Faqs.isApproved writes -1 for True: stored as 1, as a bit column.
+CREATE TRIGGER `CYTEREL_Faqs_bi` BEFORE INSERT ON `CYTEREL_Faqs`
+FOR EACH ROW SET NEW.isApproved = to_bit(NEW.isApproved);
+CREATE TRIGGER `CYTEREL_Faqs_bu` BEFORE UPDATE ON `CYTEREL_Faqs`
+FOR EACH ROW SET NEW.isApproved = to_bit(NEW.isApproved);
+
+DELIMITER ;;
+
+-- Each filter holding -1 (Null.NullInteger), '' (Null.NullString) or NULL is skipped.
+CREATE PROCEDURE `_CYTEREL_alerts_GetAlerts`(IN SentTo INT, IN SentFrom INT, IN `Type` VARCHAR(255))
+SELECT a.*, tu.DisplayName AS ToName, fu.DisplayName AS FromName
+FROM CYTEREL_Alerts a LEFT JOIN Users tu ON tu.UserID = a.UserID LEFT JOIN Users fu ON fu.UserID = a.SentBy
+WHERE (IFNULL(SentTo, -1) = -1 OR a.UserID = SentTo) AND (IFNULL(SentFrom, -1) = -1 OR a.SentBy = SentFrom)
+  AND (IFNULL(`Type`, '') = '' OR a.Type = `Type`);;
+
+-- The copies: each of the source portal's rows again, in the destination portal, with a new key.
+CREATE PROCEDURE `_CYTEREL_content_CopyContent`(IN SourcePortalID INT, IN DestinationPortalID INT)
+INSERT INTO CYTEREL_Content (PortalID, currentContent, newContent, currentTeaser, newTeaser, needsApproval, notes,
+    submittedByID, submittedByDate, updatedByID, updatedByDate, approvedByID, approvedByDate)
+SELECT DestinationPortalID, c.currentContent, c.newContent, c.currentTeaser, c.newTeaser, c.needsApproval, c.notes,
+    c.submittedByID, c.submittedByDate, c.updatedByID, c.updatedByDate, c.approvedByID, c.approvedByDate
+FROM CYTEREL_Content c WHERE c.PortalID = SourcePortalID;;
+
+CREATE PROCEDURE `_CYTEREL_faqs_CopyFaqs`(IN SourcePortalID INT, IN DestinationPortalID INT)
+INSERT INTO CYTEREL_Faqs (ModuleID, PortalID, isApproved, Question, Answer, newQuestion, newAnswer,
+    lastUpdatedBy, lastUpdatedDate, lastApprovedBy, lastApprovedDate)
+SELECT f.ModuleID, DestinationPortalID, f.isApproved, f.Question, f.Answer, f.newQuestion, f.newAnswer,
+    f.lastUpdatedBy, f.lastUpdatedDate, f.lastApprovedBy, f.lastApprovedDate
+FROM CYTEREL_Faqs f WHERE f.PortalID = SourcePortalID;;
+
+CREATE PROCEDURE `_CYTEREL_links_CopyLinks`(IN sourcePortalID INT, IN destinationPortalID INT)
+INSERT INTO CYTEREL_Links (ModuleID, PortalID, linkCategoryID, linkTitle, isApproved, linkURL, newTitle, newULR,
+    lastUpdatedBy, lastUpdatedDate, lastApprovedBy, lastApprovedDate)
+SELECT l.ModuleID, destinationPortalID, l.linkCategoryID, l.linkTitle, l.isApproved, l.linkURL, l.newTitle, l.newULR,
+    l.lastUpdatedBy, l.lastUpdatedDate, l.lastApprovedBy, l.lastApprovedDate
+FROM CYTEREL_Links l WHERE l.PortalID = sourcePortalID;;
+
+-- Puts the portal's state in place of the placeholder [State].
+CREATE PROCEDURE `_CYTEREL_content_SetStateSettings`(IN PortalID INT, IN State VARCHAR(255))
+UPDATE CYTEREL_Content c
+SET c.currentContent = REPLACE(c.currentContent, '[State]', State), c.newContent = REPLACE(c.newContent, '[State]', State),
+    c.currentTeaser = REPLACE(c.currentTeaser, '[State]', State), c.newTeaser = REPLACE(c.newTeaser, '[State]', State)
+WHERE c.PortalID = PortalID;;
+
+CREATE PROCEDURE `_CYTEREL_content_DeleteAllContent`(IN PortalID INT)
+DELETE c FROM CYTEREL_Content c WHERE c.PortalID = PortalID;;
+
+-- Newsletters of the same month and year; IsCYTEREL is text 'True' or 'False' (or '1'/'0').
+CREATE PROCEDURE `_CYTEREL_newsLetter_GetByDate`(IN NewsletterDate DATETIME, IN IsCYTEREL VARCHAR(10))
+SELECT n.* FROM CYTEREL_Newsletter n
+WHERE (NewsletterDate IS NULL OR (YEAR(n.newsletterDate) = YEAR(NewsletterDate) AND MONTH(n.newsletterDate) = MONTH(NewsletterDate)))
+  AND (IFNULL(IsCYTEREL, '') = '' OR n.isCYTEREL = (IsCYTEREL IN ('True', '1')));;
+
+CREATE PROCEDURE `_CYTEREL_content_GetModulesByPortal`(IN PortalID INT)
+SELECT m.ModuleID, m.ModuleDefID, m.ModuleTitle, m.PortalID FROM Modules m
+WHERE IFNULL(PortalID, -1) = -1 OR m.PortalID = PortalID;;
+
+DELIMITER ;
