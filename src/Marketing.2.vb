@@ -47,7 +47,7 @@ Public Class MarketingTypeController
         End Using
     End Function
 
-    Public Function GetMarketingTypeByActive(_Active As Boolean) As MarketingType
+    Public Function GetMarketingTypeByActive(_Active As Boolean) As IEnumerable(Of MarketingType)
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IEnumerable(Of MarketingType) = ctx.ExecuteQuery(Of MarketingType)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
             Return rep
@@ -141,7 +141,7 @@ Public Class MarketingVersionController
         End Using
     End Function
 
-    Public Function GetMarketingVersionByActive(_Active As Boolean) As MarketingVersion
+    Public Function GetMarketingVersionByActive(_Active As Boolean) As IEnumerable(Of MarketingVersion)
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
             Return rep
@@ -160,7 +160,7 @@ Public Class MarketingVersionController
         Using ctx As IDataContext = DataContext.Instance()
             Dim args(0) As Object
             args(0) = New SqlParameter("@TypeID", _typeID)
-            Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of Links)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_version_GetAllWithTypeName", args)
+            Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_version_GetAllWithTypeName", args)
             Return rep
         End Using
     End Function
@@ -246,7 +246,7 @@ Public Class MarketingHeaderController
         End Using
     End Function
 
-    Public Function GetMarketingHeaderByActive(_Active As Boolean) As MarketingHeader
+    Public Function GetMarketingHeaderByActive(_Active As Boolean) As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE IsActive = @0", _Active)
             Return rep

@@ -698,3 +698,147 @@ SELECT m.ModuleID, m.ModuleDefID, m.ModuleTitle, m.PortalID FROM Modules m
 WHERE IFNULL(PortalID, -1) = -1 OR m.PortalID = PortalID;;
 
 DELIMITER ;
+
+-- Forum and marketing
+CREATE TABLE `CYTERELForum_Threads` (
+    `ThreadID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ParentThread` INT,
+    `ForumID` INT,
+    `IsLocked` BOOLEAN,
+    `IsPinned` BOOLEAN,
+    `Views` INT,
+    `Replies` INT,
+    `LastPostedBy` INT,
+    `LastPostedDate` DATETIME,
+    `UserID` INT,
+    `activeThread` BOOLEAN,
+    `ThreadDate` DATETIME,
+    `ThreadSubject` VARCHAR(255),
+    `ThreadBody` TEXT,
+    `threadImage` VARCHAR(255),
+    `UpdatedBy` INT,
+    `UpdatedDate` DATETIME,
+    `Subject` VARCHAR(255) AS (`ThreadSubject`) VIRTUAL,
+    `Body` TEXT AS (`ThreadBody`) VIRTUAL
+);
+
+CREATE TABLE `CYTERELForum_Forums` (
+    `ForumID` INT AUTO_INCREMENT PRIMARY KEY,
+    `GroupID` INT,
+    `ParentThread` INT,
+    `IsAdmin` BOOLEAN,
+    `ForumName` VARCHAR(255),
+    `ForumDescription` VARCHAR(255),
+    `TotalThreads` INT,
+    `TotalPosts` INT,
+    `LastPostedBy` INT,
+    `LastPostedDate` DATETIME,
+    `sortOrder` INT,
+    `isLocked` BOOLEAN
+);
+
+CREATE TABLE `CYTERELForum_Groups` (
+    `GroupID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `GroupName` VARCHAR(255),
+    `GroupDescription` VARCHAR(255),
+    `sortOrder` INT
+);
+
+CREATE TABLE `CYTERELForum_Notification` (
+    `NotificationID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ThreadID` INT,
+    `UserID` INT,
+    `CreatedDate` DATETIME
+);
+
+CREATE TABLE `CYTERELForum_Read` (
+    `ID` INT AUTO_INCREMENT PRIMARY KEY,
+    `userID` INT,
+    `forumID` INT,
+    `threadID` INT,
+    `lastViewed` DATETIME
+);
+
+CREATE TABLE `CYTEREL_Marketing_Type` (
+    `TypeID` INT AUTO_INCREMENT PRIMARY KEY,
+    `Name` VARCHAR(255),
+    `Active` BOOLEAN,
+    `CreatedDate` DATETIME,
+    `CreatedByUser` INT,
+    `LastUpdatedDate` DATETIME,
+    `LastUpdatedByUser` INT
+);
+
+CREATE TABLE `CYTEREL_Marketing_Version` (
+    `VersionID` INT AUTO_INCREMENT PRIMARY KEY,
+    `TypeID` INT,
+    `Name` VARCHAR(255),
+    `HTMLContent` TEXT,
+    `Active` BOOLEAN,
+    `IsCYTEREL` BOOLEAN,
+    `CreatedDate` DATETIME,
+    `CreatedByUser` INT,
+    `LastUpdatedDate` DATETIME,
+    `LastUpdatedByUser` INT
+);
+
+CREATE TABLE `CYTEREL_Marketing_Header` (
+    `HeaderID` INT AUTO_INCREMENT PRIMARY KEY,
+    `HeaderName` VARCHAR(255),
+    `HTMLContent` TEXT,
+    `MemberID` INT,
+    `Active` BOOLEAN,
+    `IsCYTEREL` BOOLEAN,
+    `CreatedDate` DATETIME,
+    `CreatedByUser` INT,
+    `LastUpdatedDate` DATETIME,
+    `LastUpdatedByUser` INT,
+    `IsActive` BOOLEAN AS (`Active`) VIRTUAL
+);
+
+CREATE TABLE `CYTEREL_Marketingr` (
+    `marketingID` INT AUTO_INCREMENT PRIMARY KEY,
+    `NPIfirstEmailSubject` VARCHAR(255),
+    `NPIfirstEmail` TEXT,
+    `NPIsecondEmailSubject` VARCHAR(255),
+    `NPIsecondEmail` TEXT,
+    `NPIthirdEmailSubject` VARCHAR(255),
+    `NPIthirdEmail` TEXT,
+    `NPIforthEmailSubject` VARCHAR(255),
+    `NPIforthEmail` TEXT,
+    `GPIfirstEmailSubject` VARCHAR(255),
+    `GPIfirstEmail` TEXT,
+    `GPIsecondEmailSubject` VARCHAR(255),
+    `GPIsecondEmail` TEXT,
+    `GPIthirdEmailSubject` VARCHAR(255),
+    `GPIthirdEmail` TEXT,
+    `GPIforthEmailSubject` VARCHAR(255),
+    `GPIforthEmail` TEXT,
+    `CYTERELEmail` TEXT,
+    `GPIEmail` TEXT
+);
+
+DELIMITER ;;
+
+-- Threads whose subject contains a given Subject or whose body contains a given Body.
+CREATE PROCEDURE `_CYTERELForum_Threads_SearchThreads`(IN Subject VARCHAR(255), IN Body VARCHAR(255))
+SELECT t.* FROM CYTERELForum_Threads t
+WHERE (IFNULL(Subject, '') <> '' AND t.ThreadSubject LIKE CONCAT('%', Subject, '%'))
+   OR (IFNULL(Body, '') <> '' AND t.ThreadBody LIKE CONCAT('%', Body, '%'));;
+
+-- The forum's threads under that parent that the user has not read since their last post.
+CREATE PROCEDURE `_CYTERELForum_Threads_GetUnReadThreads`(IN ForumID INT, IN ParentThreadID INT, IN UserID INT)
+SELECT t.* FROM CYTERELForum_Threads t
+WHERE (IFNULL(ForumID, -1) = -1 OR t.ForumID = ForumID) AND (IFNULL(ParentThreadID, -1) = -1 OR t.ParentThread = ParentThreadID)
+  AND NOT EXISTS (SELECT 1 FROM CYTERELForum_Read r
+                  WHERE r.userID = UserID AND r.threadID = t.ThreadID AND r.lastViewed >= t.LastPostedDate);;
+
+CREATE PROCEDURE `_CYTEREL_marketing_version_GetAllWithTypeName`(IN TypeID INT)
+SELECT v.*, ty.Name AS TypeName FROM CYTEREL_Marketing_Version v JOIN CYTEREL_Marketing_Type ty ON ty.TypeID = v.TypeID
+WHERE IFNULL(TypeID, -1) = -1 OR v.TypeID = TypeID;;
+
+CREATE PROCEDURE `_CYTEREL_marketing_header_GetHeadersWithMemberName`()
+SELECT h.*, m.displayname AS MemberName FROM CYTEREL_Marketing_Header h LEFT JOIN CYTEREL_Members m ON m.memberID = h.MemberID;;
+
+DELIMITER ;
