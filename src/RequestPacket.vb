@@ -575,7 +575,8 @@ Public Class RequestPacketContracts
 
 	Private _sourceContractID, _sourceID As Integer
 	Private _contractStart, _contractEnd As DateTime
-       Private _contractType, _contractCost, _contractNotes As String
+       Private _contractType, _contractNotes As String
+       Private _contractCost As String = "False"
 
 	Public Property sourceContractID() As Integer
 
@@ -655,7 +656,7 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacketContracts)
            Using ctx As IDataContext = DataContext.Instance()
-               _t = ctx.GetRepository(Of RequestPacketContracts)()
+               _t = ctx.GetRepository(Of RequestPacketContracts)().Get()
            End Using
 
            Return _t
@@ -666,9 +667,8 @@ Public Class RequestPacketContracts
            Dim _t As IEnumerable(Of RequestPacketContracts)
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of RequestPacketContracts)()
-               _t = rep.Get(_sourceID)
+               _t = ctx.ExecuteQuery(Of RequestPacketContracts)(CommandType.Text, "WHERE sourceID = @0", _sourceID)
            End Using
-
            Return DirectCast(_t, IEnumerable(Of RequestPacketContracts))
 
        End Function
@@ -678,7 +678,7 @@ Public Class RequestPacketContracts
                Dim rep = ctx.GetRepository(Of RequestPacketContracts)()
                _t = rep.Get(_sourceContractID)
            End Using
-           Return DirectCast(_t, RequestPacketContracts)
+           Return _t.FirstOrDefault()
        End Function
 
        Public Function GetRequestPacketContractsByDisplaySource(_DisplaySource As Boolean) As IEnumerable(Of RequestPacketContracts)
@@ -686,7 +686,7 @@ Public Class RequestPacketContracts
            Dim _t As IEnumerable(Of RequestPacketContracts)
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of RequestPacketContracts)()
-               _t = rep.Get(_DisplaySource)
+               _t = ctx.ExecuteQuery(Of RequestPacketContracts)(CommandType.Text, "WHERE sourceID IN (SELECT sourceID FROM CYTEREL_RequestPacket_Sources WHERE displaySource = @0)", _DisplaySource)
            End Using
 
            Return _t
@@ -733,21 +733,20 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacketSources)
            Using ctx As IDataContext = DataContext.Instance()
-               _t = ctx.GetRepository(Of RequestPacketSources)()
+               _t = ctx.GetRepository(Of RequestPacketSources)().Get()
            End Using
 
            Return _t
 
        End Function
-       Public Function GetRequestPacketSourcesBySourceID(_sourceID As Boolean) As RequestPacketSources
+       Public Function GetRequestPacketSourcesBySourceID(_sourceID As Integer) As RequestPacketSources
 
            Dim _t As IEnumerable(Of RequestPacketSources)
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of RequestPacketSources)()
                _t = rep.Get(_sourceID)
            End Using
-
-           Return DirectCast(_t, RequestPacketSources)
+           Return _t.FirstOrDefault()
 
        End Function
 
@@ -795,7 +794,7 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacketNotes)
            Using ctx As IDataContext = DataContext.Instance()
-               _t = ctx.GetRepository(Of RequestPacketNotes)()
+               _t = ctx.GetRepository(Of RequestPacketNotes)().Get()
            End Using
 
            Return _t
@@ -805,7 +804,7 @@ Public Class RequestPacketContracts
            Dim _t As IEnumerable(Of RequestPacketNotes)
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of RequestPacketNotes)()
-               _t = rep.Get(_packetID)
+               _t = ctx.ExecuteQuery(Of RequestPacketNotes)(CommandType.Text, "WHERE packetID = @0", _packetID)
            End Using
            Return DirectCast(_t, IEnumerable(Of RequestPacketNotes))
        End Function
@@ -838,9 +837,10 @@ Public Class RequestPacketContracts
        Public Sub DeleteRequestPacketNotesByPacketID(_packetID As Integer)
 
            Using ctx As IDataContext = DataContext.Instance()
-               Dim objRequestPacketNotes As RequestPacketNotes = DirectCast(GetRequestPacketNotesByPacketID(_packetID),RequestPacketNotes)
                Dim rep = ctx.GetRepository(Of RequestPacketNotes)()
-               rep.Delete(objRequestPacketNotes)
+               For Each objRequestPacketNotes As RequestPacketNotes In GetRequestPacketNotesByPacketID(_packetID)
+                   rep.Delete(objRequestPacketNotes)
+               Next
            End Using
        End Sub
        Public Sub UpdateRequestPacketNotes(t As RequestPacketNotes)
@@ -914,7 +914,7 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacket)
            Using ctx As IDataContext = DataContext.Instance()
-               _t = ctx.GetRepository(Of RequestPacket)()
+               _t = ctx.GetRepository(Of RequestPacket)().Get()
            End Using
 
            Return _t
@@ -978,11 +978,11 @@ Public Class RequestPacketContracts
            End Using
            Return _t
        End Function
-       Public Function GetRequestPacketByPacketID(_PacketID As Boolean) As RequestPacket
-           Dim _t As IEnumerable(Of RequestPacket)
+       Public Function GetRequestPacketByPacketID(_PacketID As Integer) As RequestPacket
+           Dim _t As RequestPacket
            Using ctx As IDataContext = DataContext.Instance()
                Dim rep = ctx.GetRepository(Of RequestPacket)()
-               _t = rep.Get(_PacketID)
+               _t = rep.GetById(_PacketID)
            End Using
            Return DirectCast(_t, RequestPacket)
        End Function
@@ -1030,13 +1030,13 @@ Public Class RequestPacketContracts
        End Sub
 
        Public Sub DeleteRequestPacketBySourceID(_sourceID As Integer)
-           Dim _t As RequestPacket
            Dim ctx As IDataContext = DataContext.Instance()
            ' Try/Finally releases this context even if the query or the delete throws.
            ' DeleteRequestPacket opens a second context while this one is still open.
            Try
-               _t = DirectCast(ctx.ExecuteQuery(Of RequestPacket)(CommandType.Text, "WHERE SourceID = @0", _sourceID), RequestPacket)
-               DeleteRequestPacket(_t)
+               For Each _t As RequestPacket In ctx.ExecuteQuery(Of RequestPacket)(CommandType.Text, "WHERE SourceID = @0", _sourceID)
+                   DeleteRequestPacket(_t)
+               Next
            Finally
                If (ctx IsNot Nothing) Then
                    ctx.Dispose()

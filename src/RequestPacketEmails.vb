@@ -13,7 +13,7 @@ Imports DotNetNuke.ComponentModel.DataAnnotations
 ''' Mapped to CYTEREL_RequestPacket_Emails and cached for 20 minutes. The Scope attribute makes
 ''' Get(scopeValue) filter on requestpacketEmailID.
 ''' </summary>
-<TableName("CYTEREL_RequestPacket_Emails"), PrimaryKey("requestpacketEmaiID", AutoIncrement:=True)> _
+<TableName("CYTEREL_RequestPacket_Emails"), PrimaryKey("requestpacketEmailID", AutoIncrement:=True)> _
 <Cacheable("CYTERELRequestPacketEmails", CacheItemPriority.Normal, 20)> _
 <Scope("requestpacketEmailID")> _
 Public Class RequestPacketEmails
@@ -42,7 +42,7 @@ Public Class RequestPacketEmails
     ''' "True" or "1" gives True, "False" or "0" gives False, and Nothing gives False. Other
     ''' text throws InvalidCastException. Setting it stores "True" or "False".
     ''' </summary>
-    Private _title As String
+    Private _title As String = "False"
     Public Property title() As Boolean
         Get
             Return _title

@@ -705,7 +705,7 @@ Public Class ResourcesController
 
     Public Function GetResources(ByVal _resourceId As Integer, ByVal portalId As Integer) As Resources
         Using ctx As IDataContext = DataContext.Instance
-            Return ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE ResourceID = @0", _resourceId)
+            Return ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE ResourceID = @0", _resourceId).FirstOrDefault()
 
         End Using
     End Function
@@ -720,28 +720,26 @@ Public Class ResourcesController
     Public Function GetResourcesByResourcesID(ByVal _resourceId As Integer) As Resources
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of Resources) = ctx.GetRepository(Of Resources)()
-            Dim r As IEnumerable(Of Resources)
-            r = rep.Get(Of Integer )(_resourceId)
-            Return DirectCast(r, Resources)
+            Return rep.GetById(Of Integer)(_resourceId)
         End Using
     End Function
 
-    Public Function GetResourcesByCategoryID(ByVal _categoryId As Integer) As Resources
+    Public Function GetResourcesByCategoryID(ByVal _categoryId As Integer) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of RequestPacketSources)(CommandType.Text, "WHERE CategoryID = @0", _categoryId)
-            Return DirectCast(r, Resources)
+            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0", _categoryId)
+            Return r
         End Using
     End Function
-    Public Function GetResourcesByCategoryIDAndDisplayGPI(ByVal _categoryId As Integer, ByVal _displayGPI As Boolean) As Resources
+    Public Function GetResourcesByCategoryIDAndDisplayGPI(ByVal _categoryId As Integer, ByVal _displayGPI As Boolean) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of RequestPacketSources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayGPI = @1", _categoryId, _displayGPI)
-            Return DirectCast(r, Resources)
+            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayGPI = @1", _categoryId, _displayGPI)
+            Return r
         End Using
     End Function
-    Public Function GetResourcesByCategoryIDAndDisplayCYTEREL(ByVal _categoryId As Integer, ByVal _displayCYTEREL As Boolean) As Resources
+    Public Function GetResourcesByCategoryIDAndDisplayCYTEREL(ByVal _categoryId As Integer, ByVal _displayCYTEREL As Boolean) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of RequestPacketSources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayCYTEREL = @1", _categoryId, _displayCYTEREL)
-            Return DirectCast(r, Resources)
+            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayCYTEREL = @1", _categoryId, _displayCYTEREL)
+            Return r
         End Using
     End Function
     ''' <summary>
@@ -791,7 +789,7 @@ Public Class ResourcesController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of Resources) = ctx.GetRepository(Of Resources)()
             Dim t As Resources
-            t = rep.Get(Of Integer)(_resourcesID)
+            t = rep.GetById(Of Integer)(_resourcesID)
             rep.Delete(t)
         End Using
     End Sub
@@ -820,7 +818,7 @@ Public Class ResourcesCategoriesController
             Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim Res As IEnumerable(Of ResourcesCategories)
             Res = rep.Get(Of Integer )(_categoryId)
-            Return DirectCast(Res, ResourcesCategories)
+            Return Res.FirstOrDefault()
         End Using
     End Function
 
@@ -836,7 +834,7 @@ Public Class ResourcesCategoriesController
 
     Public Function GetResourcesCategories(ByVal categoryId As Integer, ByVal portalId As Integer) As ResourcesCategories
         Using ctx As IDataContext = DataContext.Instance
-            Return ctx.GetRepository(Of ResourcesCategories)().GetById(Of Integer, Integer)(categoryId, portalId)
+            Return ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE categoryID = @0 AND PortalID = @1", categoryId, portalId).FirstOrDefault()
 
         End Using
     End Function
@@ -856,7 +854,7 @@ Public Class ResourcesCategoriesController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim Res As IEnumerable(Of ResourcesCategories)
-            Res = rep.Get(Of Integer)(_parentCategory)
+            Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE parentCategory = @0", _parentCategory)
             Return Res
         End Using
     End Function
@@ -865,7 +863,7 @@ Public Class ResourcesCategoriesController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim Res As IEnumerable(Of ResourcesCategories)
-            Res = rep.Get(Of Integer)(_portalId)
+            Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE PortalID = @0", _portalId)
             Return Res
         End Using
     End Function
@@ -886,7 +884,7 @@ Public Class ResourcesCategoriesController
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim t As ResourcesCategories
-            t = rep.Get(Of Integer)(_categoryID)
+            t = rep.GetById(Of Integer)(_categoryID)
             rep.Delete(t)
         End Using
     End Sub

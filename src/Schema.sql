@@ -842,3 +842,180 @@ CREATE PROCEDURE `_CYTEREL_marketing_header_GetHeadersWithMemberName`()
 SELECT h.*, m.displayname AS MemberName FROM CYTEREL_Marketing_Header h LEFT JOIN CYTEREL_Members m ON m.memberID = h.MemberID;;
 
 DELIMITER ;
+
+-- Request packets and resources
+CREATE TABLE `CYTEREL_RequestPacket` (
+    `packetID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ModuleID` INT,
+    `PortalID` INT,
+    `firstname` VARCHAR(255),
+    `lastname` VARCHAR(255),
+    `name` VARCHAR(255),
+    `address` VARCHAR(255),
+    `city` VARCHAR(255),
+    `state` VARCHAR(255),
+    `county` VARCHAR(255),
+    `zip` VARCHAR(255),
+    `email` VARCHAR(255),
+    `phone` VARCHAR(255),
+    `cell` VARCHAR(255),
+    `desiredlocation` VARCHAR(255),
+    `howdidyouhear` INT,
+    `howdidyouhearother` VARCHAR(255),
+    `comments` TEXT,
+    `adate` DATETIME,
+    `status` VARCHAR(255),
+    `isCYTEREL` BOOLEAN,
+    `notes` TEXT,
+    `shippingcosts` VARCHAR(255),
+    `updatedDate` DATETIME,
+    `updatedBy` INT,
+    `packetSent` BOOLEAN,
+    `optOut` BOOLEAN,
+    `email1Sent` DATETIME,
+    `email2Sent` DATETIME,
+    `email3Sent` DATETIME,
+    `email4Sent` DATETIME,
+    `businessphone` VARCHAR(255),
+    `howcontact` VARCHAR(255),
+    `besttime` VARCHAR(255),
+    `dob` DATETIME,
+    `maritalstatus` VARCHAR(255),
+    `firstchoice` VARCHAR(255),
+    `secondchoice` VARCHAR(255),
+    `whenstart` VARCHAR(255),
+    `fulltime` VARCHAR(255),
+    `currentduties` VARCHAR(255),
+    `yearsatjob` VARCHAR(255),
+    `annualincome` VARCHAR(255),
+    `joblastyears` VARCHAR(255),
+    `capital` VARCHAR(255),
+    `funding` VARCHAR(255),
+    `sbabankloan` BOOLEAN,
+    `rollover` BOOLEAN,
+    `savings` BOOLEAN,
+    `homeequity` BOOLEAN,
+    `otherloantype` VARCHAR(255),
+    `otherfundingsource` VARCHAR(255),
+    `publicrelations` INT,
+    `construction` INT,
+    `meetinggoals` INT,
+    `timemanagement` INT,
+    `contactsoon` BOOLEAN,
+    `questions` TEXT,
+    `nextstepdate` DATETIME,
+    `SourceID` INT AS (`howdidyouhear`) VIRTUAL
+);
+
+CREATE TABLE `CYTEREL_RequestPacket_Contracts` (
+    `sourceContractID` INT AUTO_INCREMENT PRIMARY KEY,
+    `sourceID` INT,
+    `contractStart` DATETIME,
+    `contractEnd` DATETIME,
+    `contractType` VARCHAR(255),
+    `contractCost` BOOLEAN,
+    `contractNotes` TEXT
+);
+
+CREATE TABLE `CYTEREL_RequestPacket_Sources` (
+    `sourceID` INT AUTO_INCREMENT PRIMARY KEY,
+    `sourceName` VARCHAR(255),
+    `displaySource` BOOLEAN,
+    `notes` TEXT
+);
+
+CREATE TABLE `CYTEREL_RequestPacket_Emails` (
+    `requestpacketEmailID` INT AUTO_INCREMENT PRIMARY KEY,
+    `subject` VARCHAR(255),
+    `title` BOOLEAN,
+    `body` TEXT,
+    `UpdatedBy` INT,
+    `UpdatedDate` DATETIME
+);
+
+CREATE TABLE `CYTEREL_RequestPacketNotes` (
+    `requestpacketNoteID` INT AUTO_INCREMENT PRIMARY KEY,
+    `packetID` INT,
+    `category` VARCHAR(255),
+    `updatedDate` DATETIME,
+    `updatedBy` INT,
+    `type` VARCHAR(255),
+    `note` TEXT
+);
+
+CREATE TABLE `CYTEREL_Resources` (
+    `resourceID` INT AUTO_INCREMENT PRIMARY KEY,
+    `ModuleID` INT,
+    `categoryID` INT,
+    `PortalID` INT,
+    `Type` VARCHAR(255),
+    `Content` TEXT,
+    `Title` VARCHAR(255),
+    `Description` TEXT,
+    `FileName` VARCHAR(255),
+    `DateUpdated` DATETIME,
+    `UpdatedBy` INT,
+    `DateAdded` DATETIME,
+    `AddedBy` INT,
+    `dSource` VARCHAR(255),
+    `displayCYTEREL` VARCHAR(5),
+    `displayGPI` VARCHAR(5)
+);
+
+CREATE TABLE `CYTEREL_ResourcesCategories` (
+    `categoryID` INT AUTO_INCREMENT PRIMARY KEY,
+    `PortalID` INT,
+    `ModuleID` INT,
+    `parentCategory` INT,
+    `categoryName` VARCHAR(255),
+    `dSource` VARCHAR(255)
+);
+
+-- displayCYTEREL and displayGPI are text "True"/"False" kept as bit values.
+CREATE TRIGGER `CYTEREL_Resources_bi` BEFORE INSERT ON `CYTEREL_Resources`
+FOR EACH ROW SET NEW.displayCYTEREL = to_bit(NEW.displayCYTEREL), NEW.displayGPI = to_bit(NEW.displayGPI);
+CREATE TRIGGER `CYTEREL_Resources_bu` BEFORE UPDATE ON `CYTEREL_Resources`
+FOR EACH ROW SET NEW.displayCYTEREL = to_bit(NEW.displayCYTEREL), NEW.displayGPI = to_bit(NEW.displayGPI);
+
+DELIMITER ;;
+
+-- Follow-up e-mail N is due for a packet not opted out whose e-mail N is still unset (NULL or
+-- 0001-01-01), once the packet (N = 1) or e-mail N-1 has been sent.
+CREATE PROCEDURE `_CYTEREL_requestpacket_GetEmailList1`()
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE NOT IFNULL(p.optOut, 0) AND (p.email1Sent IS NULL OR p.email1Sent <= '0001-01-01') AND IFNULL(p.packetSent, 0);;
+
+CREATE PROCEDURE `_CYTEREL_requestpacket_GetEmailList2`()
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE NOT IFNULL(p.optOut, 0) AND (p.email2Sent IS NULL OR p.email2Sent <= '0001-01-01') AND p.email1Sent > '0001-01-01';;
+
+CREATE PROCEDURE `_CYTEREL_requestpacket_GetEmailList3`()
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE NOT IFNULL(p.optOut, 0) AND (p.email3Sent IS NULL OR p.email3Sent <= '0001-01-01') AND p.email2Sent > '0001-01-01';;
+
+CREATE PROCEDURE `_CYTEREL_requestpacket_GetEmailList4`()
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE NOT IFNULL(p.optOut, 0) AND (p.email4Sent IS NULL OR p.email4Sent <= '0001-01-01') AND p.email3Sent > '0001-01-01';;
+
+-- Name matches a firstname, lastname or name containing it.
+CREATE PROCEDURE `_CYTEREL_requestpacket_GetFiltered`(IN Status VARCHAR(255), IN State VARCHAR(255), IN Name VARCHAR(255), IN City VARCHAR(255), IN Email VARCHAR(255))
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE (IFNULL(Status, '') = '' OR p.status = Status) AND (IFNULL(State, '') = '' OR p.state = State)
+  AND (IFNULL(Name, '') = '' OR p.firstname LIKE CONCAT('%', Name, '%') OR p.lastname LIKE CONCAT('%', Name, '%') OR p.name LIKE CONCAT('%', Name, '%'))
+  AND (IFNULL(City, '') = '' OR p.city = City) AND (IFNULL(Email, '') = '' OR p.email = Email);;
+
+-- Packets of the source dated from StartDate through the whole day of EndDate.
+CREATE PROCEDURE `_CYTEREL_requestpacket_getByFilter`(IN SourceID INT, IN StartDate DATETIME, IN EndDate DATETIME)
+SELECT p.* FROM CYTEREL_RequestPacket p
+WHERE (IFNULL(SourceID, -1) = -1 OR p.howdidyouhear = SourceID) AND (StartDate IS NULL OR p.adate >= StartDate)
+  AND (EndDate IS NULL OR p.adate < DATE(EndDate) + INTERVAL 1 DAY);;
+
+-- The display flags are text 'True'/'False'; SearchText is looked for in Title and Description.
+CREATE PROCEDURE `_CYTEREL_Resources_GetCurrentResources`(IN CategoryID INT, IN DisplayCYTEREL VARCHAR(10), IN DisplayGPT VARCHAR(10), IN SearchText VARCHAR(255))
+SELECT r.* FROM CYTEREL_Resources r
+WHERE (IFNULL(CategoryID, -1) = -1 OR r.categoryID = CategoryID)
+  AND (IFNULL(DisplayCYTEREL, '') = '' OR r.displayCYTEREL = to_bit(DisplayCYTEREL))
+  AND (IFNULL(DisplayGPT, '') = '' OR r.displayGPI = to_bit(DisplayGPT))
+  AND (IFNULL(SearchText, '') = '' OR r.Title LIKE CONCAT('%', SearchText, '%') OR r.Description LIKE CONCAT('%', SearchText, '%'));;
+
+DELIMITER ;
