@@ -1,6 +1,3 @@
-Imports System.Configuration
-Imports MySqlConnector
-
 ''' <summary>Direct SQL for rows that no controller writes (reference data, the CMS's own tables).</summary>
 Public Module Db
     Public Sub Execute(sql As String, ParamArray args() As Object)

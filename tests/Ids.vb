@@ -1,5 +1,3 @@
-Imports System.Threading
-
 ''' <summary>Ids of a test's own (portal, company, member ...), so tests never read each other's rows.</summary>
 Public Module Ids
     Private _last As Integer = CInt(Date.UtcNow.Ticks Mod 100000) * 10000

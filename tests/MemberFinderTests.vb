@@ -1,5 +1,3 @@
-Imports Xunit
-
 Public Class MemberFinderTests
     Private ReadOnly _members As New MembersInfoController()
 

@@ -1,5 +1,3 @@
-Imports Xunit
-
 Public Class RequestPacketAndResourceTests
     Private ReadOnly _packets As New RequestPacketController()
 

@@ -1,5 +1,3 @@
-Imports Xunit
-
 Public Class SiteContentTests
 
     Private Shared Function AddUser(displayName As String) As Integer

@@ -1,5 +1,4 @@
 ' Stand-in for the CMS's data-annotation attributes: they only carry the mapping that Repository reads.
-Imports System.Web.Caching
 
 Namespace DotNetNuke.ComponentModel.DataAnnotations
 

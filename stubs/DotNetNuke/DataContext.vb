@@ -1,12 +1,5 @@
 ' Stand-in for the CMS's data layer: one open MariaDB connection per context (MySqlConnector),
 ' mapping rows to the classes by their data-annotation attributes.
-Imports System.Collections.Generic
-Imports System.Configuration
-Imports System.Data
-Imports System.Linq
-Imports System.Reflection
-Imports DotNetNuke.ComponentModel.DataAnnotations
-Imports MySqlConnector
 
 Namespace DotNetNuke.Data
 
