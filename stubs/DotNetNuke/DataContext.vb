@@ -61,7 +61,7 @@ Namespace DotNetNuke.Data
         End Sub
     End Class
 
-    Public Class Repository(Of T As Class)
+    Friend Class Repository(Of T As Class)
         Implements IRepository(Of T)
 
         Private ReadOnly _connection As MySqlConnection
