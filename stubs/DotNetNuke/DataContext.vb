@@ -70,18 +70,9 @@ Namespace DotNetNuke.Data
             _connection = connection
         End Sub
 
-        Friend Shared ReadOnly Property Table As String
-            Get
-                Dim a = GetType(T).GetCustomAttribute(Of TableNameAttribute)()
-                Return If(a Is Nothing, GetType(T).Name, a.TableName)
-            End Get
-        End Property
-
-        Private Shared ReadOnly Property Key As PrimaryKeyAttribute
-            Get
-                Return GetType(T).GetCustomAttribute(Of PrimaryKeyAttribute)()
-            End Get
-        End Property
+        ' The mapping of T, read once per class.
+        Friend Shared ReadOnly Table As String = If(GetType(T).GetCustomAttribute(Of TableNameAttribute)()?.TableName, GetType(T).Name)
+        Private Shared ReadOnly Key As PrimaryKeyAttribute = GetType(T).GetCustomAttribute(Of PrimaryKeyAttribute)()
 
         Private Shared ReadOnly Property ScopeColumn As String
             Get
@@ -89,13 +80,9 @@ Namespace DotNetNuke.Data
             End Get
         End Property
 
-        Private Shared ReadOnly Property Columns As PropertyInfo()
-            Get
-                Return GetType(T).GetProperties(BindingFlags.Public Or BindingFlags.Instance).Where(
-                    Function(p) p.GetIndexParameters().Length = 0 AndAlso p.CanRead AndAlso
-                                p.GetCustomAttribute(Of IgnoreColumnAttribute)() Is Nothing).ToArray()
-            End Get
-        End Property
+        Private Shared ReadOnly Columns As PropertyInfo() = GetType(T).GetProperties(BindingFlags.Public Or BindingFlags.Instance).Where(
+            Function(p) p.GetIndexParameters().Length = 0 AndAlso p.CanRead AndAlso
+                        p.GetCustomAttribute(Of IgnoreColumnAttribute)() Is Nothing).ToArray()
 
         Private Shared Function KeyProperty() As PropertyInfo
             Return Columns.First(Function(p) String.Equals(p.Name, Key.ColumnName, StringComparison.OrdinalIgnoreCase))
