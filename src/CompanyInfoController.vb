@@ -28,7 +28,7 @@ Public Class CompanyInfoController
         End Using
     End Function
     Public Function GetCompanyInfos(_portalId As Integer) As IEnumerable(Of CompanyInfo)
-        GetCompanyInfos = GetCompanyInfo()
+        GetCompanyInfos = GetCompanyInfosByPortal(_portalId)
     End Function
     Public Function GetCompanyInfosByPortal(ByVal _portalId As Integer) As IEnumerable(Of CompanyInfo)
         Using ctx As IDataContext = DataContext.Instance()

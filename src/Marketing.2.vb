@@ -121,6 +121,8 @@ Public Class MarketingVersion
     Public Property CreatedByUser As Integer
     Public Property LastUpdatedDate As DateTime
     Public Property LastUpdatedByUser As Integer
+    <IgnoreColumn()>
+    Public Property TypeName As String
 End Class
 
 ''' <summary>
@@ -230,6 +232,8 @@ Public Class MarketingHeader
     Public Property CreatedByUser As Integer
     Public Property LastUpdatedDate As DateTime
     Public Property LastUpdatedByUser As Integer
+    <IgnoreColumn()>
+    Public Property MemberName As String
 End Class
 Public Class MarketingHeaderController
 

@@ -153,10 +153,8 @@ Public Class NewsController
        Public Function GetcurrentNews(_today As Date, _portalId As Integer) As IEnumerable(Of News)
            Dim _News As IEnumerable(Of News)
            Using ctx As IDataContext = DataContext.Instance()
-               ' Keeps only rows whose EndDate is on or after _today, newest posted first. The
-               ' portal compared is one less than the argument, so passing 5 matches rows with
-               ' PortalID 4.
-               _News = ctx.ExecuteQuery(Of News)(CommandType.Text, "WHERE EndDate >= @0 AND PortalID = (@1 - 1) ORDER BY PostedDate DESC ", _today, _portalId)
+               ' Keeps only rows of this portal whose EndDate is on or after _today, newest posted first.
+               _News = ctx.ExecuteQuery(Of News)(CommandType.Text, "WHERE EndDate >= @0 AND PortalID = @1 ORDER BY PostedDate DESC ", _today, _portalId)
            End Using
 
            Return _News

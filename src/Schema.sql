@@ -222,15 +222,16 @@ CALL `_CYTEREL_members_FindByCityCountyState`('USA', City, County, State);;
 CREATE PROCEDURE `_CYTEREL_members_FindByCityCountyStateCanada`(IN City VARCHAR(255), IN County VARCHAR(255), IN State VARCHAR(255))
 CALL `_CYTEREL_members_FindByCityCountyState`('Canada', City, County, State);;
 
--- Members whose own zip lies within pMiles miles (great-circle, Earth radius 3959 miles) of pZip, nearest first.
+-- Members whose own zip lies within pMiles miles (great-circle, Earth radius 3959 miles) of pZip, each once at its shortest distance, nearest first.
 CREATE PROCEDURE `_CYTEREL_members_FindClose`(IN pCountry VARCHAR(20), IN pZip VARCHAR(10), IN pMiles INT)
 SELECT m.* FROM (
-    SELECT m.memberID, 3959 * ACOS(LEAST(1, GREATEST(-1,
+    SELECT m.memberID, MIN(3959 * ACOS(LEAST(1, GREATEST(-1,
         COS(RADIANS(o.Latitude)) * COS(RADIANS(z.Latitude)) * COS(RADIANS(z.Longitude - o.Longitude))
-        + SIN(RADIANS(o.Latitude)) * SIN(RADIANS(z.Latitude))))) AS miles
+        + SIN(RADIANS(o.Latitude)) * SIN(RADIANS(z.Latitude)))))) AS miles
     FROM CYTEREL_Members m
     JOIN CYTEREL_ZipCodes z ON z.Zip = m.zip AND z.Country = pCountry
-    JOIN CYTEREL_ZipCodes o ON o.Zip = pZip AND o.Country = pCountry) d
+    JOIN CYTEREL_ZipCodes o ON o.Zip = pZip AND o.Country = pCountry
+    GROUP BY m.memberID) d
 JOIN CYTEREL_Members m ON m.memberID = d.memberID
 WHERE IFNULL(pMiles, -1) = -1 OR d.miles <= pMiles
 ORDER BY d.miles;;

@@ -8,10 +8,12 @@ Public Class CompaniesAndMembersTests
         Dim b As New CompanyInfo With {.PortalID = portal, .corp_name = "Beta"}
         c.CreateCompanyInfo(a)
         c.CreateCompanyInfo(b)
+        c.CreateCompanyInfo(New CompanyInfo With {.PortalID = NewId(), .corp_name = "Elsewhere"})
         Assert.NotEqual(0, a.CompanyID)
         Assert.NotEqual(a.CompanyID, b.CompanyID)
 
         Assert.Equal({"Alpha", "Beta"}, c.GetCompanyInfosByPortal(portal).Select(Function(x) x.corp_name).OrderBy(Function(n) n))
+        Assert.Equal({"Alpha", "Beta"}, c.GetCompanyInfos(portal).Select(Function(x) x.corp_name).OrderBy(Function(n) n))
         Assert.Equal("Alpha", c.GetCompanyInfoByCompanyId(a.CompanyID).Single().corp_name)
         Assert.True(c.GetCompanyInfo(a.CompanyID, portal).Single().IsActive)
         Assert.Empty(c.GetCompanyInfo(a.CompanyID, portal + 1))

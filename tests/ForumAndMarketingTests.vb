@@ -158,7 +158,7 @@ Public Class ForumAndMarketingTests
         Assert.Equal("Draft", versions.GetMarketingVersionByTypeIDActiveIsCYTEREL(type.TypeID, False, True).Single().Name)
         Assert.Equal("Partner", versions.GetMarketingVersionByTypeIDActiveIsCYTEREL(type.TypeID, True, False).Single().Name)
         Assert.Contains(versions.GetMarketingVersionByActive(False), Function(x) x.VersionID = draft.VersionID)
-        Assert.Equal({"Draft", "Live", "Partner"}, versions.GetAllWithTypeName(type.TypeID).Select(Function(x) x.Name).OrderBy(Function(n) n))
+        Assert.Equal({"Draft Postcard", "Live Postcard", "Partner Postcard"}, versions.GetAllWithTypeName(type.TypeID).Select(Function(x) x.Name & " " & x.TypeName).OrderBy(Function(n) n))
         draft.HTMLContent = "<p>hi</p>"
         versions.UpdateMarketingVersion(draft)
         Assert.Equal("<p>hi</p>", versions.GetMarketingVersionByVersionID(draft.VersionID).HTMLContent)
@@ -188,7 +188,10 @@ Public Class ForumAndMarketingTests
         Assert.Equal({"Global", "Mine"}, names(c.GetMarketingHeaderByGlobalAndMemberID(member.memberID, True)))
         Assert.Equal({"Mine"}, names(c.GetMarketingHeaderByGlobalAndMemberID(member.memberID, False)))
         Assert.Equal({"Global", "Mine"}, names(c.GetMarketingHeaderByActive(True)))
-        Assert.Equal(4, names(c.GetMarketingHeaderWithMemberName()).Length)
+        Dim owners = c.GetMarketingHeaderWithMemberName().Where(Function(h) ids.Contains(h.HeaderID)).ToDictionary(Function(h) h.HeaderName, Function(h) h.MemberName)
+        Assert.Equal(4, owners.Count)
+        Assert.Equal("Header Owner", owners("Mine off"))
+        Assert.Null(owners("Global"))
 
         mineOff.Active = True
         c.UpdateMarketingHeader(mineOff)

@@ -62,9 +62,10 @@ Public Class MemberFinderTests
     Public Sub FindClose_WithinMilesNearestFirst()
         Dim id = CStr(NewId())
         Dim company = NewCompany(NewId())
-        ' One degree of latitude is 69.1 miles at radius 3959.
+        ' One degree of latitude is 69.1 miles at radius 3959. A ZIP may be listed twice: its member comes back once, at the nearer place.
         AddZip("A" & id, "Origin", "", "PA", "USA", 40, -75)
         AddZip("B" & id, "Ten", "", "PA", "USA", 40.1449, -75)
+        AddZip("B" & id, "Ten too", "", "PA", "USA", 40.3, -75)
         AddZip("D" & id, "Twenty", "", "PA", "USA", 40.3, -75)
         AddZip("E" & id, "Border", "", "ON", "Canada", 40.01, -75)
         Dim twenty = NewMember(company.CompanyID, "Twenty", Sub(m) m.zip = "D" & id)

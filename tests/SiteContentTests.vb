@@ -165,9 +165,11 @@ Public Class SiteContentTests
         Assert.Equal("Old", c.GetNews(old.newsID).title)
         Assert.Equal("Early", c.GetNewsByNewsID(early.newsID).title)
         Assert.Equal(3, c.GetNewsByPortalID(portal).Count())
-        ' The given SQL compares the portal with one less than the argument; newest posted first.
-        Assert.Equal({"Late", "Early"}, c.GetcurrentNews(#2024-06-01#, portal + 1).Select(Function(x) x.title))
-        Assert.Empty(c.GetcurrentNews(#2024-06-01#, portal))
+        Dim elsewhere As New News With {.portalID = NewId(), .title = "Elsewhere", .enddate = #2024-12-31#, .postedDate = #2024-04-01#}
+        c.CreateNews(elsewhere)
+        ' Only the portal's own news still running on the day, newest posted first.
+        Assert.Equal({"Late", "Early"}, c.GetcurrentNews(#2024-06-01#, portal).Select(Function(x) x.title))
+        Assert.Equal({"Elsewhere"}, c.GetcurrentNews(#2024-06-01#, elsewhere.portalID).Select(Function(x) x.title))
 
         late.title = "Later"
         c.UpdateNews(late)
