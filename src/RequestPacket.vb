@@ -666,7 +666,6 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacketContracts)
            Using ctx As IDataContext = DataContext.Instance()
-               Dim rep = ctx.GetRepository(Of RequestPacketContracts)()
                _t = ctx.ExecuteQuery(Of RequestPacketContracts)(CommandType.Text, "WHERE sourceID = @0", _sourceID)
            End Using
            Return DirectCast(_t, IEnumerable(Of RequestPacketContracts))
@@ -685,7 +684,6 @@ Public Class RequestPacketContracts
 
            Dim _t As IEnumerable(Of RequestPacketContracts)
            Using ctx As IDataContext = DataContext.Instance()
-               Dim rep = ctx.GetRepository(Of RequestPacketContracts)()
                _t = ctx.ExecuteQuery(Of RequestPacketContracts)(CommandType.Text, "WHERE sourceID IN (SELECT sourceID FROM CYTEREL_RequestPacket_Sources WHERE displaySource = @0)", _DisplaySource)
            End Using
 
@@ -803,7 +801,6 @@ Public Class RequestPacketContracts
        Public Function GetRequestPacketNotesByPacketID(_packetID As Integer) As IEnumerable(Of RequestPacketNotes)
            Dim _t As IEnumerable(Of RequestPacketNotes)
            Using ctx As IDataContext = DataContext.Instance()
-               Dim rep = ctx.GetRepository(Of RequestPacketNotes)()
                _t = ctx.ExecuteQuery(Of RequestPacketNotes)(CommandType.Text, "WHERE packetID = @0", _packetID)
            End Using
            Return DirectCast(_t, IEnumerable(Of RequestPacketNotes))

@@ -852,7 +852,6 @@ Public Class ResourcesCategoriesController
 
     Public Function GetResourcesCategoriesByParentCategory(ByVal _parentCategory As Integer) As IEnumerable(Of ResourcesCategories)
         Using ctx As IDataContext = DataContext.Instance
-            Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim Res As IEnumerable(Of ResourcesCategories)
             Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE parentCategory = @0", _parentCategory)
             Return Res
@@ -861,7 +860,6 @@ Public Class ResourcesCategoriesController
 
     Public Function GetResourcesCategoriesByPortalID(ByVal _portalId As Integer) As IEnumerable(Of ResourcesCategories)
         Using ctx As IDataContext = DataContext.Instance
-            Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
             Dim Res As IEnumerable(Of ResourcesCategories)
             Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE PortalID = @0", _portalId)
             Return Res
