@@ -105,7 +105,7 @@ Public Class MembersCertificationsController
     Public Function GetMembersCertificationssByCertificationCategoryId(_certificationCategoryId As Integer) As IEnumerable(Of MembersCertifications)
         Using ctx = DataContext.Instance()
             Return ctx.ExecuteQuery(Of MembersCertifications)(CommandType.Text, _
-                        "WHERE CertificationCategoryId = " & _
+                        "WHERE certCategoryID = " & _
                       " @0", _certificationCategoryId)
         End Using
     End Function

@@ -37,15 +37,14 @@ Public Class MembersInfo
 	Public Property phone4() As String
 	Public Property phone4Show() As Boolean
 	''' <summary>
-	''' This is exposed as a Boolean but kept as text. Setting True stores "True", and reading
-	''' converts that text back to a Boolean.
+	''' The home phone number, kept as text.
 	''' </summary>
-	Private _home As String = "False"
-	Public Property home() As Boolean
+	Private _home As String
+	Public Property home() As String
 		Get
 			Return _home
 		End Get
-		Set(ByVal value As Boolean)
+		Set(ByVal value As String)
 			_home = value
 		End Set
 	End Property
@@ -53,14 +52,14 @@ Public Class MembersInfo
 	Public Property cell() As String
 	Public Property cellShow() As Boolean
 	''' <summary>
-	''' This follows the same Boolean-over-text pattern as home.
+	''' The fax number, kept as text as home is.
 	''' </summary>
-	Private _fax As String = "False"
-	Public Property fax() As Boolean
+	Private _fax As String
+	Public Property fax() As String
 		Get
 			Return _fax
 		End Get
-		Set(ByVal value As Boolean)
+		Set(ByVal value As String)
 			_fax = value
 		End Set
 	End Property
@@ -79,14 +78,14 @@ Public Class MembersInfo
 	Public Property po_state() As String
 	Public Property po_zip() As String
 	''' <summary>
-	''' This follows the same Boolean-over-text pattern as home.
+	''' The state license number, kept as text as home is.
 	''' </summary>
-	Private _state_license As String = "False"
-	Public Property state_license() As Boolean
+	Private _state_license As String
+	Public Property state_license() As String
 		Get
 			Return _state_license
 		End Get
-		Set(ByVal value As Boolean)
+		Set(ByVal value As String)
 			_state_license = value
 		End Set
 	End Property

@@ -108,10 +108,10 @@ CREATE TABLE `CYTEREL_Members` (
     `phone3Show` BOOLEAN,
     `phone4` VARCHAR(255),
     `phone4Show` BOOLEAN,
-    `home` BOOLEAN,
+    `home` VARCHAR(255),
     `cell` VARCHAR(255),
     `cellShow` BOOLEAN,
-    `fax` BOOLEAN,
+    `fax` VARCHAR(255),
     `faxShow` BOOLEAN,
     `address` VARCHAR(255),
     `city` VARCHAR(255),
@@ -125,7 +125,7 @@ CREATE TABLE `CYTEREL_Members` (
     `po_city` VARCHAR(255),
     `po_state` VARCHAR(255),
     `po_zip` VARCHAR(255),
-    `state_license` BOOLEAN,
+    `state_license` VARCHAR(255),
     `show_stateLic` BOOLEAN,
     `certifications` VARCHAR(255),
     `memberships` VARCHAR(255),
@@ -272,8 +272,7 @@ CREATE TABLE `CYTEREL_Members_Certifications` (
     `certDescription` VARCHAR(255),
     `picURL` VARCHAR(255),
     `certComment` VARCHAR(255),
-    `certVerification` BOOLEAN,
-    `CertificationCategoryId` INT AS (`certCategoryID`) VIRTUAL
+    `certVerification` BOOLEAN
 );
 
 CREATE TABLE `CYTEREL_frachisee_changes` (

@@ -32,15 +32,14 @@ Public Class CompaniesAndMembersTests
     Public Sub MemberRecords_CrudAndLookups()
         Dim c As New MembersInfoController()
         Dim company = NewId()
-        Dim a As New MembersInfo With {.CompanyID = company, .firstname = "Ann", .IsActive = True, .DisplayOnWeb = True, .home = True}
+        Dim a As New MembersInfo With {.CompanyID = company, .firstname = "Ann", .IsActive = True, .DisplayOnWeb = True, .home = "555-0101", .fax = "555-0102", .state_license = "IL-4471"}
         Dim b As New MembersInfo With {.CompanyID = company, .firstname = "Bob", .webImage = "bob.png", .webImageApproved = True}
         c.CreateMembersInfo(a)
         c.CreateMembersInfo(b)
 
         Dim read = c.GetMembersInfo(a.memberID)
         Assert.Equal("Ann", read.firstname)
-        Assert.True(read.home)
-        Assert.False(read.fax)
+        Assert.Equal({"555-0101", "555-0102", "IL-4471"}, {read.home, read.fax, read.state_license})
         Assert.Equal(CStr(company), read.CompanyID)
         Assert.Null(c.GetMembersInfo(-5))
         Assert.Equal({"Ann", "Bob"}, c.GetMembersInfosByCompanyId(company).Select(Function(x) x.firstname).OrderBy(Function(n) n))
