@@ -6,13 +6,13 @@ Imports DotNetNuke.ComponentModel.DataAnnotations
 Imports System.Web
 Imports System.Web.Caching
 ''' <summary>
-''' Content for a module. ModuleID is the primary key, so each module has at most one row, and the
-''' database assigns the key on Insert. DAL2 caches rows under "CYTEREL_Content" for 20 minutes and
+''' Content for a module. ModuleID is the primary key, so each module has at most one row, and
+''' Insert writes the ModuleID that the caller sets. DAL2 caches rows under "CYTEREL_Content" for 20 minutes and
 ''' scopes them by PortalID. Properties map to columns by name, so renaming one needs the same
 ''' change in CYTEREL_Content.
 ''' </summary>
 <TableName("CYTEREL_Content")> _
-<PrimaryKey("ModuleID", AutoIncrement:=True)> _
+<PrimaryKey("ModuleID", AutoIncrement:=False)> _
 <Cacheable("CYTEREL_Content", CacheItemPriority.Normal, 20)> _
 <Scope("PortalID")> _
 Public Class Content

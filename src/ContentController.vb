@@ -44,7 +44,7 @@ Public Class ContentController
     End Function
     Public Function GetContentsByNeedsApproval(ByVal _needsApproval As Boolean) As IEnumerable(Of Content)
         Using ctx As IDataContext = DataContext.Instance()
-            GetContentsByNeedsApproval = ctx.ExecuteQuery(Of Content)(CommandType.Text, "WHERE needsApprovalId = @0", _needsApproval)
+            GetContentsByNeedsApproval = ctx.ExecuteQuery(Of Content)(CommandType.Text, "WHERE needsApproval = @0", _needsApproval)
         End Using
     End Function
 

@@ -502,6 +502,8 @@ CREATE TABLE `CYTEREL_Members_Territories` (
 
 
 -- Site content: alerts, module content, FAQs, links, news, newsletters, home page texts, states, quotes
+-- ModuleID is the module's own id, given on insert; AUTO_INCREMENT serves the copies of
+-- _CYTEREL_content_CopyContent alone.
 CREATE TABLE `CYTEREL_Content` (
     `ModuleID` INT AUTO_INCREMENT PRIMARY KEY,
     `PortalID` INT,
@@ -516,8 +518,7 @@ CREATE TABLE `CYTEREL_Content` (
     `updatedByID` INT,
     `updatedByDate` DATETIME NULL,
     `approvedByID` INT,
-    `approvedByDate` DATETIME NULL,
-    `needsApprovalId` BOOLEAN AS (`needsApproval`) VIRTUAL
+    `approvedByDate` DATETIME NULL
 );
 
 CREATE TABLE `CYTEREL_States` (

@@ -50,15 +50,16 @@ Public Class SiteContentTests
     <Fact>
     Public Sub Content_CrudCopyStateSettingsAndDeleteAll()
         Dim c As New ContentController()
-        Dim portal = NewId(), other = NewId(), copy = NewId()
-        Dim a As New Content With {.PortalID = portal, .currentContent = "Serving [State] since 1990", .newTeaser = "Best in [State]", .needsApproval = True}
-        Dim b As New Content With {.PortalID = portal, .currentContent = "Plain"}
-        Dim o As New Content With {.PortalID = other, .currentContent = "Also in [State]"}
+        Dim portal = NewId(), other = NewId(), copy = NewId(), moduleB = NewId()
+        ' Content is created for a module: the module's own id is the key.
+        Dim a As New Content With {.ModuleID = NewId(), .PortalID = portal, .currentContent = "Serving [State] since 1990", .newTeaser = "Best in [State]", .needsApproval = True}
+        Dim b As New Content With {.ModuleID = moduleB, .PortalID = portal, .currentContent = "Plain"}
+        Dim o As New Content With {.ModuleID = NewId(), .PortalID = other, .currentContent = "Also in [State]"}
         c.CreateContent(a)
         c.CreateContent(b)
         c.CreateContent(o)
         Assert.Null(c.GetContent(a.ModuleID).submittedByDate)
-        Assert.Equal("Plain", c.GetContentsByModuleId(b.ModuleID).currentContent)
+        Assert.Equal("Plain", c.GetContentsByModuleId(moduleB).currentContent)
         Assert.Contains(c.GetContentsByNeedsApproval(True), Function(x) x.ModuleID = a.ModuleID)
         Assert.DoesNotContain(c.GetContentsByNeedsApproval(False), Function(x) x.ModuleID = a.ModuleID)
         b.submittedByDate = #2024-03-03#
