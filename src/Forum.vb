@@ -101,7 +101,7 @@ Public Class ForumThreadsController
     Public Function GetForumThreadsFind(_findString As String) As IEnumerable(Of ForumThreads)
         Dim findString As String = "%" + _findString + "%"
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE SUBJECT LIKE @0 OR BODY LIKE @0 ", findString)
+            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE ThreadSubject LIKE @0 OR ThreadBody LIKE @0 ", findString)
 
             Return rep
         End Using

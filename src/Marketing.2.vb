@@ -252,20 +252,20 @@ Public Class MarketingHeaderController
 
     Public Function GetMarketingHeaderByActive(_Active As Boolean) As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE IsActive = @0", _Active)
+            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE Active = @0", _Active)
             Return rep
         End Using
     End Function
 
     Public Function GetMarketingHeaderByGlobalAndMemberID(_memberID As Integer, _isCYTEREL As Boolean) As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE (MemberID = 0 AND IsCYTEREL = @1  AND IsActive = 1) OR (MemberID = @0 AND IsActive=1)", _memberID, _isCYTEREL)
+            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE (MemberID = 0 AND IsCYTEREL = @1  AND Active = 1) OR (MemberID = @0 AND Active=1)", _memberID, _isCYTEREL)
             Return rep
         End Using
     End Function
     Public Function GetMarketingHeaderWithMemberName() As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim args(0) As Object
+            Dim args() As Object = {}
             Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_header_GetHeadersWithMemberName", args)
             Return rep
         End Using

@@ -718,9 +718,7 @@ CREATE TABLE `CYTERELForum_Threads` (
     `ThreadBody` TEXT,
     `threadImage` VARCHAR(255),
     `UpdatedBy` INT,
-    `UpdatedDate` DATETIME,
-    `Subject` VARCHAR(255) AS (`ThreadSubject`) VIRTUAL,
-    `Body` TEXT AS (`ThreadBody`) VIRTUAL
+    `UpdatedDate` DATETIME
 );
 
 CREATE TABLE `CYTERELForum_Forums` (
@@ -794,8 +792,7 @@ CREATE TABLE `CYTEREL_Marketing_Header` (
     `CreatedDate` DATETIME,
     `CreatedByUser` INT,
     `LastUpdatedDate` DATETIME,
-    `LastUpdatedByUser` INT,
-    `IsActive` BOOLEAN AS (`Active`) VIRTUAL
+    `LastUpdatedByUser` INT
 );
 
 CREATE TABLE `CYTEREL_Marketingr` (
