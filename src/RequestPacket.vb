@@ -575,8 +575,7 @@ Public Class RequestPacketContracts
 
 	Private _sourceContractID, _sourceID As Integer
 	Private _contractStart, _contractEnd As DateTime
-       Private _contractType, _contractNotes As String
-       Private _contractCost As String = "False"
+       Private _contractType, _contractCost, _contractNotes As String
 
 	Public Property sourceContractID() As Integer
 
@@ -625,15 +624,13 @@ Public Class RequestPacketContracts
            End Set
        End Property
        ''' <summary>
-       ''' Setting stores the text "True" or "False" in the String field, and getting converts it
-       ''' back. Stored text such as "True", "False" or "0" converts. Other text throws
-       ''' InvalidCastException.
+       ''' The contract's cost, kept as text.
        ''' </summary>
-       Public Property contractCost() As Boolean
+       Public Property contractCost() As String
            Get
                Return Me._contractCost
            End Get
-           Set(ByVal Value As Boolean)
+           Set(ByVal Value As String)
                Me._contractCost = Value
            End Set
        End Property

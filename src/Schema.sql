@@ -911,7 +911,7 @@ CREATE TABLE `CYTEREL_RequestPacket_Contracts` (
     `contractStart` DATETIME,
     `contractEnd` DATETIME,
     `contractType` VARCHAR(255),
-    `contractCost` BOOLEAN,
+    `contractCost` VARCHAR(255),
     `contractNotes` TEXT
 );
 

@@ -134,11 +134,11 @@ Public Class RequestPacketAndResourceTests
 
         Dim contracts As New RequestPacketContractsController()
         Dim a As New RequestPacketContracts With {.sourceID = shown.sourceID, .contractType = "Booth"}
-        Dim b As New RequestPacketContracts With {.sourceID = hidden.sourceID, .contractType = "Spot", .contractCost = True}
+        Dim b As New RequestPacketContracts With {.sourceID = hidden.sourceID, .contractType = "Spot", .contractCost = "1250.00"}
         contracts.CreateRequestPacketContracts(a)
         contracts.CreateRequestPacketContracts(b)
         Assert.Equal("Booth", contracts.GetRequestPacketContractsBySourceID(shown.sourceID).Single().contractType)
-        Assert.True(contracts.GetRequestPacketContractsBySourceContractID(b.sourceContractID).contractCost)
+        Assert.Equal("1250.00", contracts.GetRequestPacketContractsBySourceContractID(b.sourceContractID).contractCost)
         Assert.Null(contracts.GetRequestPacketContractsBySourceContractID(-5))
         Dim shownIds = contracts.GetRequestPacketContractsByDisplaySource(True).Select(Function(c) c.sourceContractID).ToList()
         Assert.Contains(a.sourceContractID, shownIds)
