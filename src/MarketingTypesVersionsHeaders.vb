@@ -5,7 +5,7 @@ Imports DotNetNuke.Data
 Imports System.Data.SqlClient
 
 
-#Region ""
+#Region "Types"
 ''' <summary>
 ''' Maps to CYTEREL_Marketing_Type. The database assigns TypeID on insert. Repository reads are
 ''' cached under "MarketingType" for 20 minutes at normal priority. The scope column is the key
@@ -101,7 +101,7 @@ End Class
 #End Region
 
 
-#Region ""
+#Region "Versions"
 ''' <summary>
 ''' Maps to CYTEREL_Marketing_Version. Cached reads are grouped by TypeID, so each type's versions
 ''' share one cache entry.
@@ -213,7 +213,7 @@ End Class
 
 
 
-#Region ""
+#Region "Headers"
 ''' <summary>
 ''' Maps to CYTEREL_Marketing_Header. Cached reads are grouped by MemberID.
 ''' </summary>
