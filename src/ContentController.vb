@@ -14,12 +14,12 @@ Imports System.Collections.Generic
 Public Class ContentController
 
     ''' <summary>
-    ''' The primary key of Content is ModuleID, so _contentId is looked up as a module ID.
+    ''' The primary key of Content is ModuleID, so the content is looked up by its module.
     ''' </summary>
-    Public Function GetContent(ByVal _contentId As Integer) As Content
+    Public Function GetContent(ByVal _moduleId As Integer) As Content
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of Content) = ctx.GetRepository(Of Content)
-            GetContent = rep.GetById(_contentId)
+            GetContent = rep.GetById(_moduleId)
         End Using
     End Function
 

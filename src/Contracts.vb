@@ -430,14 +430,12 @@ Public Class MembersContractsController
         End Using
     End Sub
     ''' <summary>
-    ''' The argument is the full record, not an ID; its MemberContractID picks the row. Update
-    ''' writes every mapped column, so unset fields overwrite stored values with Nothing, False,
-    ''' zero or Date.MinValue.
+    ''' The record's MemberContractID picks the row. Update writes every mapped column, so unset
+    ''' fields overwrite stored values with Nothing, False, zero or Date.MinValue.
     ''' </summary>
-    Public Sub UpdateMembersContracts(_memberContractId As MembersContracts)
+    Public Sub UpdateMembersContracts(t As MembersContracts)
         Using ctx = DataContext.Instance()
             Dim rep = ctx.GetRepository(Of MembersContracts)()
-            Dim t As MembersContracts = _memberContractId
             rep.Update(t)
         End Using
     End Sub

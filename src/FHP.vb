@@ -24,10 +24,10 @@ Public Class FHPController
     ''' <summary>
     ''' Reads a single row by primary key.
     ''' </summary>
-    Public Function GetFHPByFHPID(_fhpIdID As Integer) As FHP
+    Public Function GetFHPByFHPID(_fhpID As Integer) As FHP
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of FHP) = ctx.GetRepository(Of FHP)()
-            Return rep.GetById(_fhpIdID)
+            Return rep.GetById(_fhpID)
         End Using
     End Function
 
@@ -69,13 +69,13 @@ Public Class FHPController
     End Sub
 
     ''' <summary>
-    ''' Same result in one context. The argument is passed to GetById as the fhpID.
+    ''' Same result in one context.
     ''' </summary>
-    Public Sub DeleteFHPByFHPID(_newsletterId As Integer)
+    Public Sub DeleteFHPByFHPID(_fhpID As Integer)
         Dim t As FHP
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of FHP) = ctx.GetRepository(Of FHP)()
-            t = rep.GetById(_newsletterId)
+            t = rep.GetById(_fhpID)
             rep.Delete(t)
         End Using
     End Sub

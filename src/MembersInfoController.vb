@@ -166,10 +166,10 @@ Public Class MembersInfoController
         DeleteMembersInfo(mrObj)
     End Sub
 
-    Public Sub UpdateMembersInfo(_memberID As MembersInfo)
+    Public Sub UpdateMembersInfo(t As MembersInfo)
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of MembersInfo) = ctx.GetRepository(Of MembersInfo)()
-            rep.Update(_memberID)
+            rep.Update(t)
         End Using
     End Sub
 

@@ -214,8 +214,8 @@ Public Class MembersServicesController
     ''' loaded object by its key.
     ''' </summary>
     Public Sub DeleteMembersServicesByServicesID(ByVal t As Integer)
-        Dim rep = GetMembersServices(t)
-        Me.DeleteMembersServices(rep)
+        Dim services = GetMembersServices(t)
+        Me.DeleteMembersServices(services)
     End Sub
     ''' <summary>
     ''' Update writes every mapped column from t. Fields left unset on t replace what is stored.
@@ -241,10 +241,10 @@ Public Class MembersMembershipsController
     ''' <summary>
     ''' Looks the row up by the primary key declared on the class.
     ''' </summary>
-    Public Function GetMembersMemberships(ByVal Membersid As Integer) As MembersMemberships
+    Public Function GetMembersMemberships(ByVal _membershipID As Integer) As MembersMemberships
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep = ctx.GetRepository(Of MembersMemberships)()
-            Return rep.GetById(Of Integer)(Membersid)
+            Return rep.GetById(Of Integer)(_membershipID)
         End Using
     End Function
     Public Sub CreateMembersMemberships(ByVal t As MembersMemberships)
@@ -254,8 +254,8 @@ Public Class MembersMembershipsController
         End Using
     End Sub
     Public Sub DeleteMembersMembershipsByMembershipID(ByVal t As Integer)
-        Dim rep = Me.GetMembersMemberships(t)
-        Me.DeleteMembersMemberships(rep)
+        Dim membership = Me.GetMembersMemberships(t)
+        Me.DeleteMembersMemberships(membership)
     End Sub
     Public Sub DeleteMembersMemberships(ByVal t As MembersMemberships)
         Using ctx As IDataContext = DataContext.Instance

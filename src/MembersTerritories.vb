@@ -207,8 +207,8 @@ Public Class MembersServicesLinkController
         ' Two steps, each in its own data context with no shared transaction: the row is read
         ' by key, then deleted. If no row has that key, the read yields Nothing and that value
         ' is passed on unchanged.
-        Dim rep = GetMembersServicesLink(t)
-        DeleteMembersServicesLink(rep)
+        Dim link = GetMembersServicesLink(t)
+        DeleteMembersServicesLink(link)
     End Sub
 
     Public Sub UpdateMembersServicesLink(ByVal t As MembersServicesLink)
@@ -385,13 +385,11 @@ Public Class MembersMapLinkController
     ''' <summary>
     ''' Looks up one map link by its primary key and returns Nothing when no row has it.
     ''' </summary>
-    Public Function GetMembersMapLink(ByVal _memberid As Integer) As MembersMapLink
+    Public Function GetMembersMapLink(ByVal _mapLinkId As Integer) As MembersMapLink
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of MembersMapLink) = ctx.GetRepository(Of MembersMapLink)()
 
-            ' GetById matches the mapLinkID primary key column, whatever the argument is
-            ' called.
-            Return rep.GetById(Of Integer)(_memberid)
+            Return rep.GetById(Of Integer)(_mapLinkId)
         End Using
     End Function
 
@@ -437,8 +435,8 @@ Public Class MembersMapLinkController
 
     Public Sub DeleteMembersMapLink(ByVal t As Integer)
         ' Same read-then-delete pattern as the other controllers, in two separate contexts.
-        Dim rep = GetMembersMapLink(t)
-        DeleteMembersMapLink(rep)
+        Dim link = GetMembersMapLink(t)
+        DeleteMembersMapLink(link)
     End Sub
 
     Public Sub DeleteMembersMapLink(ByVal t As MembersMapLink)
@@ -522,8 +520,8 @@ Public Class MembersStateLinkController
 
     Public Sub DeleteMembersStateLink(ByVal t As Integer)
         ' Reads the row by its stateLinkID, then deletes it in a second context.
-        Dim rep = GetMembersStateLink(t)
-        DeleteMembersStateLink(rep)
+        Dim link = GetMembersStateLink(t)
+        DeleteMembersStateLink(link)
     End Sub
 
     Public Sub UpdateMembersStateLink(ByVal t As MembersStateLink)
@@ -598,13 +596,13 @@ Public Class MembersCountyLinkController
     ''' Unlike the other delete-by-key methods, this overload never loads an object, so it works
     ''' when the caller holds only the key.
     ''' </summary>
-    Public Sub DeleteMembersCountyLink(ByVal _memberCountyLink As Integer)
+    Public Sub DeleteMembersCountyLink(ByVal _countyLinkId As Integer)
         Using ctx As IDataContext = DataContext.Instance()
             Dim rep As IRepository(Of MembersCountyLink) = ctx.GetRepository(Of MembersCountyLink)()
 
             ' Deletes by a WHERE condition on CountyLinkID without reading the row first, so
             ' it takes one round trip. When no row matches, nothing is removed.
-            rep.Delete("WHERE CountyLinkID = @0", _memberCountyLink)
+            rep.Delete("WHERE CountyLinkID = @0", _countyLinkId)
         End Using
     End Sub
 
@@ -967,8 +965,8 @@ Public Class MembersTerritoriesController
 
     Public Sub DeleteMembersTerritories(ByVal t As Integer)
         ' Reads the row through GetMembersTerritories, then deletes it in a second context.
-        Dim rep = GetMembersTerritories(t)
-        DeleteMembersTerritories(rep)
+        Dim territory = GetMembersTerritories(t)
+        DeleteMembersTerritories(territory)
     End Sub
 
     Public Sub UpdateMembersTerritories(ByVal t As MembersTerritories)
@@ -1229,8 +1227,8 @@ Public Class MembersInsuranceController
     Public Sub DeleteMembersInsurance(ByVal t As Integer)
         ' Reads the row by key, then deletes it in a second context. A missing key gives
         ' Nothing, and that is what reaches the delete.
-        Dim rep = GetMembersInsurance(t)
-        DeleteMembersInsurance(rep)
+        Dim insurance = GetMembersInsurance(t)
+        DeleteMembersInsurance(insurance)
     End Sub
 
     Public Sub DeleteMembersInsurance(ByVal t As MembersInsurance)

@@ -99,10 +99,10 @@ Public Class RequestPacketEmailsController
     ''' <summary>
     ''' Looks the row up by the primary key declared on the class.
     ''' </summary>
-    Public Function GetRequestPacketEmailsByEmailID(ByVal _sourceID As Integer) As RequestPacketEmails
+    Public Function GetRequestPacketEmailsByEmailID(ByVal _requestpacketEmailID As Integer) As RequestPacketEmails
         Using ctx As IDataContext = DataContext.Instance
             Dim rep = ctx.GetRepository(Of RequestPacketEmails)()
-            Return rep.GetById(Of Integer)(_sourceID)
+            Return rep.GetById(Of Integer)(_requestpacketEmailID)
         End Using
     End Function
     ''' <summary>
