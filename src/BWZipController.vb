@@ -38,8 +38,7 @@ Public Class BWZipController
 
     Public Function GetBWZipByCompanyID(ByVal _companyID As Integer) As IEnumerable(Of BWZip)
         Using ctx As IDataContext = DataContext.Instance
-            Dim b As IEnumerable(Of BWZip) = ctx.ExecuteQuery(Of BWZip)(CommandType.Text, "WHERE companyId = @0", _companyID)
-            Return b
+            Return ctx.ExecuteQuery(Of BWZip)(CommandType.Text, "WHERE companyId = @0", _companyID)
         End Using
     End Function
 

@@ -102,14 +102,12 @@ Public Class StatesController
     End Function
     Public Function GetStatesByCountry(ByVal _country As String) As IEnumerable(Of States)
         Using ctx As IDataContext = DataContext.Instance
-            Dim s As IEnumerable(Of States) = ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Country = @0", _country)
-            Return s
+            Return ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Country = @0", _country)
         End Using
     End Function
     Public Function GetStatesByAbbr(ByVal _abbr As String) As States
         Using ctx As IDataContext = DataContext.Instance
-            Dim s As IEnumerable(Of States) = ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Abbr = @0", _abbr)
-            Return s.FirstOrDefault()
+            Return ctx.ExecuteQuery(Of States)(CommandType.Text, "WHERE Abbr = @0", _abbr).FirstOrDefault()
         End Using
     End Function
 

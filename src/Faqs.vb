@@ -203,11 +203,10 @@ Public Class FaqsController
     End Function
     Public Sub CopyFaqs(_sourcePortal As Integer, _destinationPortalId As Integer)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IRepository(Of Faqs) = ctx.GetRepository(Of Faqs)()
             Dim arrParams(1) As Object
             arrParams(0) = New SqlParameter("@SourcePortalID", _sourcePortal)
             arrParams(1) = New SqlParameter("@DestinationPortalID", _destinationPortalId)
-            Dim ret As IEnumerable(Of Faqs) = ctx.ExecuteQuery(Of Faqs)(CommandType.StoredProcedure, "_CYTEREL_faqs_CopyFaqs", arrParams)
+            ctx.ExecuteQuery(Of Faqs)(CommandType.StoredProcedure, "_CYTEREL_faqs_CopyFaqs", arrParams)
         End Using
     End Sub
     Public Sub CreateFaqs(t As Faqs)

@@ -55,8 +55,7 @@ Public Class ForumThreadsController
 
     Public Function GetForumThreadsByForumID(_forumID As Integer) As IEnumerable(Of ForumThreads)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE forumID = @0 ", _forumID)
-            Return rep
+            Return ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE forumID = @0 ", _forumID)
         End Using
     End Function
     ''' <summary>
@@ -64,8 +63,7 @@ Public Class ForumThreadsController
     ''' </summary>
     Public Function GetForumThreadsByParentThread(_parentThread As Integer) As IEnumerable(Of ForumThreads)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE ParentThread = @0 ", _parentThread)
-            Return rep
+            Return ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE ParentThread = @0 ", _parentThread)
         End Using
     End Function
 
@@ -78,8 +76,7 @@ Public Class ForumThreadsController
             Dim args(1) As Object
             args(0) = New SqlParameter("@Subject", _strSubject)
             args(1) = New SqlParameter("@Body", _strBody)
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.StoredProcedure, "_CYTERELForum_Threads_SearchThreads", args)
-            Return rep
+            Return ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.StoredProcedure, "_CYTERELForum_Threads_SearchThreads", args)
         End Using
     End Function
 
@@ -92,8 +89,7 @@ Public Class ForumThreadsController
             args(0) = New SqlParameter("@ForumID", _forumID)
             args(1) = New SqlParameter("@ParentThreadID", _parentThreadID)
             args(2) = New SqlParameter("@UserID", _userID)
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.StoredProcedure, "_CYTERELForum_Threads_GetUnReadThreads", args)
-            Return rep
+            Return ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.StoredProcedure, "_CYTERELForum_Threads_GetUnReadThreads", args)
         End Using
     End Function
 
@@ -101,9 +97,7 @@ Public Class ForumThreadsController
     Public Function GetForumThreadsFind(_findString As String) As IEnumerable(Of ForumThreads)
         Dim findString As String = "%" + _findString + "%"
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of ForumThreads) = ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE ThreadSubject LIKE @0 OR ThreadBody LIKE @0 ", findString)
-
-            Return rep
+            Return ctx.ExecuteQuery(Of ForumThreads)(System.Data.CommandType.Text, "WHERE ThreadSubject LIKE @0 OR ThreadBody LIKE @0 ", findString)
         End Using
     End Function
 

@@ -76,8 +76,7 @@ Public Class GetAQuoteController
     ''' </summary>
     Public Function GetGetAQuoteByPortalId(_portalId As Integer) As IEnumerable(Of GetAQuote)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of GetAQuote) = ctx.ExecuteQuery(Of GetAQuote)(System.Data.CommandType.Text, "WHERE PortalID = @0 ", _portalId)
-            Return rep
+            Return ctx.ExecuteQuery(Of GetAQuote)(System.Data.CommandType.Text, "WHERE PortalID = @0 ", _portalId)
         End Using
     End Function
 

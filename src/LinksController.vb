@@ -77,7 +77,6 @@ Public Class LinksController
 	Public Sub CopyLinks(ByVal _sourcePortalID As Integer, ByVal _destinationPortalID As Integer)
 
 		Using ctx As IDataContext = DataContext.Instance()
-			Dim rep = ctx.GetRepository(Of Links)
 			Dim args(1) As Object
 			' These parameters are passed by name, so the names must match the procedure's own
 			' parameter names.

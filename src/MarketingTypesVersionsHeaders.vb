@@ -49,8 +49,7 @@ Public Class MarketingTypeController
 
     Public Function GetMarketingTypeByActive(_Active As Boolean) As IEnumerable(Of MarketingType)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingType) = ctx.ExecuteQuery(Of MarketingType)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingType)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
         End Using
     End Function
 
@@ -145,15 +144,13 @@ Public Class MarketingVersionController
 
     Public Function GetMarketingVersionByActive(_Active As Boolean) As IEnumerable(Of MarketingVersion)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.Text, "WHERE Active =  @0 ", _Active)
         End Using
     End Function
 
     Public Function GetMarketingVersionByTypeIDActiveIsCYTEREL(_typeID As Integer, _isActive As Boolean, _isCYTEREL As Boolean) As IEnumerable(Of MarketingVersion)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.Text, "WHERE TypeID =  @0 AND Active = @1 AND IsCYTEREL = @2 ", _typeID, _isActive, _isCYTEREL)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.Text, "WHERE TypeID =  @0 AND Active = @1 AND IsCYTEREL = @2 ", _typeID, _isActive, _isCYTEREL)
         End Using
     End Function
 
@@ -162,8 +159,7 @@ Public Class MarketingVersionController
         Using ctx As IDataContext = DataContext.Instance()
             Dim args(0) As Object
             args(0) = New SqlParameter("@TypeID", _typeID)
-            Dim rep As IEnumerable(Of MarketingVersion) = ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_version_GetAllWithTypeName", args)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingVersion)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_version_GetAllWithTypeName", args)
         End Using
     End Function
 
@@ -252,22 +248,19 @@ Public Class MarketingHeaderController
 
     Public Function GetMarketingHeaderByActive(_Active As Boolean) As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE Active = @0", _Active)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE Active = @0", _Active)
         End Using
     End Function
 
     Public Function GetMarketingHeaderByGlobalAndMemberID(_memberID As Integer, _isCYTEREL As Boolean) As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE (MemberID = 0 AND IsCYTEREL = @1  AND Active = 1) OR (MemberID = @0 AND Active=1)", _memberID, _isCYTEREL)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.Text, "WHERE (MemberID = 0 AND IsCYTEREL = @1  AND Active = 1) OR (MemberID = @0 AND Active=1)", _memberID, _isCYTEREL)
         End Using
     End Function
     Public Function GetMarketingHeaderWithMemberName() As IEnumerable(Of MarketingHeader)
         Using ctx As IDataContext = DataContext.Instance()
             Dim args() As Object = {}
-            Dim rep As IEnumerable(Of MarketingHeader) = ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_header_GetHeadersWithMemberName", args)
-            Return rep
+            Return ctx.ExecuteQuery(Of MarketingHeader)(System.Data.CommandType.StoredProcedure, "_CYTEREL_marketing_header_GetHeadersWithMemberName", args)
         End Using
     End Function
 

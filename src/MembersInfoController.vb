@@ -44,7 +44,6 @@ Public Class MembersInfoController
 
     Public Function GetMembersInfosByCompanyId(_companyId As Integer) As IEnumerable(Of MembersInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IRepository(Of MembersInfo) = ctx.GetRepository(Of MembersInfo)()
             ' The text starts at WHERE, so DNN's data layer adds the SELECT for the table mapped
             ' to MembersInfo. @0 binds to the first trailing argument.
             Return ctx.ExecuteQuery(Of MembersInfo)(CommandType.Text, "WHERE CompanyId = @0", _companyId)
@@ -52,7 +51,6 @@ Public Class MembersInfoController
     End Function
     Public Function GetMembersInfosByCompanyIdDisplayOnWebIsActive(_companyId As Integer, _displayOnWeb As Boolean, _isActive As Boolean) As IEnumerable(Of MembersInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IRepository(Of MembersInfo) = ctx.GetRepository(Of MembersInfo)()
             ' The placeholders bind by position: @0 to _companyId, @1 to _displayOnWeb and @2 to
             ' _isActive. The argument order must follow the placeholder numbers.
             Return ctx.ExecuteQuery(Of MembersInfo)(CommandType.Text, "WHERE CompanyId = @0 AND DisplayOnWeb = @1 AND IsActive = @2", _companyId, _displayOnWeb, _isActive)
@@ -60,7 +58,6 @@ Public Class MembersInfoController
     End Function
     Public Function GetMembersInfosByWebImageApproved(_webImageApproved As Boolean) As IEnumerable(Of MembersInfo)
         Using ctx As IDataContext = DataContext.Instance()
-            Dim rep As IRepository(Of MembersInfo) = ctx.GetRepository(Of MembersInfo)()
             ' In SQL Server, Len of NULL is NULL and Len ignores trailing spaces. Rows with a
             ' NULL, empty or all-blank webImage therefore never match, whatever _webImageApproved
             ' is.

@@ -38,14 +38,12 @@ Public Class MembersZipCodeLinkController
 
     Public Function GetMembersZipCodeLinkByZipCode(ByVal _zip As String) As MembersZipCodeLink
         Using ctx As IDataContext = DataContext.Instance
-            Dim d As IEnumerable(Of MembersZipCodeLink) = ctx.ExecuteQuery(Of MembersZipCodeLink)(CommandType.Text, "WHERE Zip = @0", _zip)
-            Return d.FirstOrDefault()
+            Return ctx.ExecuteQuery(Of MembersZipCodeLink)(CommandType.Text, "WHERE Zip = @0", _zip).FirstOrDefault()
         End Using
     End Function
     Public Function GetByMemberTerritoryID(ByVal _memberTerritoryId As Integer) As IEnumerable(Of MembersZipCodeLink)
         Using ctx As IDataContext = DataContext.Instance
-            Dim d As IEnumerable(Of MembersZipCodeLink) = ctx.ExecuteQuery(Of MembersZipCodeLink)(CommandType.Text, "WHERE MemberTerritoryID = @0", _memberTerritoryId)
-            Return d
+            Return ctx.ExecuteQuery(Of MembersZipCodeLink)(CommandType.Text, "WHERE MemberTerritoryID = @0", _memberTerritoryId)
         End Using
     End Function
 

@@ -726,20 +726,17 @@ Public Class ResourcesController
 
     Public Function GetResourcesByCategoryID(ByVal _categoryId As Integer) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0", _categoryId)
-            Return r
+            Return ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0", _categoryId)
         End Using
     End Function
     Public Function GetResourcesByCategoryIDAndDisplayGPI(ByVal _categoryId As Integer, ByVal _displayGPI As Boolean) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayGPI = @1", _categoryId, _displayGPI)
-            Return r
+            Return ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayGPI = @1", _categoryId, _displayGPI)
         End Using
     End Function
     Public Function GetResourcesByCategoryIDAndDisplayCYTEREL(ByVal _categoryId As Integer, ByVal _displayCYTEREL As Boolean) As IEnumerable(Of Resources)
         Using ctx As IDataContext = DataContext.Instance
-            Dim r As IEnumerable(Of Resources) = ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayCYTEREL = @1", _categoryId, _displayCYTEREL)
-            Return r
+            Return ctx.ExecuteQuery(Of Resources)(CommandType.Text, "WHERE CategoryID = @0 AND DisplayCYTEREL = @1", _categoryId, _displayCYTEREL)
         End Using
     End Function
     ''' <summary>
@@ -816,9 +813,7 @@ Public Class ResourcesCategoriesController
     Public Function GetResourcesCategoriesByCategoryID(ByVal _categoryId As Integer) As ResourcesCategories
         Using ctx As IDataContext = DataContext.Instance
             Dim rep As IRepository(Of ResourcesCategories) = ctx.GetRepository(Of ResourcesCategories)()
-            Dim Res As IEnumerable(Of ResourcesCategories)
-            Res = rep.Get(Of Integer )(_categoryId)
-            Return Res.FirstOrDefault()
+            Return rep.Get(Of Integer )(_categoryId).FirstOrDefault()
         End Using
     End Function
 
@@ -852,17 +847,13 @@ Public Class ResourcesCategoriesController
 
     Public Function GetResourcesCategoriesByParentCategory(ByVal _parentCategory As Integer) As IEnumerable(Of ResourcesCategories)
         Using ctx As IDataContext = DataContext.Instance
-            Dim Res As IEnumerable(Of ResourcesCategories)
-            Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE parentCategory = @0", _parentCategory)
-            Return Res
+            Return ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE parentCategory = @0", _parentCategory)
         End Using
     End Function
 
     Public Function GetResourcesCategoriesByPortalID(ByVal _portalId As Integer) As IEnumerable(Of ResourcesCategories)
         Using ctx As IDataContext = DataContext.Instance
-            Dim Res As IEnumerable(Of ResourcesCategories)
-            Res = ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE PortalID = @0", _portalId)
-            Return Res
+            Return ctx.ExecuteQuery(Of ResourcesCategories)(CommandType.Text, "WHERE PortalID = @0", _portalId)
         End Using
     End Function
 
