@@ -69,11 +69,11 @@ Public Class Faqs
     ''' </summary>
     Public Property isApproved As Integer
         Get
-            Return CBool(_isApproved)
+            Return _isApproved
         End Get
 
         Set(value As Integer)
-            _isApproved = CBool(value)
+            _isApproved = value
         End Set
     End Property
     Public Property Question As String

@@ -137,7 +137,7 @@ Public Class NewsController
                _News = rep.GetById(_newsId)
            End Using
 
-           Return DirectCast(_News, News)
+           Return _News
 
        End Function
        Public Function GetNewsByPortalID(_portalId As Integer) As IEnumerable(Of News)
@@ -165,7 +165,7 @@ Public Class NewsController
 			_News = ctx.GetRepository(Of News)().GetById(_newsId)
 		End Using
 
-           Return DirectCast(_News, News)
+           Return _News
 
        End Function
        ''' <summary>

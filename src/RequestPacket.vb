@@ -665,7 +665,7 @@ Public Class RequestPacketContracts
            Using ctx As IDataContext = DataContext.Instance()
                _t = ctx.ExecuteQuery(Of RequestPacketContracts)(CommandType.Text, "WHERE sourceID = @0", _sourceID)
            End Using
-           Return DirectCast(_t, IEnumerable(Of RequestPacketContracts))
+           Return _t
 
        End Function
        Public Function GetRequestPacketContractsBySourceContractID(_sourceContractID As Integer) As RequestPacketContracts
@@ -800,7 +800,7 @@ Public Class RequestPacketContracts
            Using ctx As IDataContext = DataContext.Instance()
                _t = ctx.ExecuteQuery(Of RequestPacketNotes)(CommandType.Text, "WHERE packetID = @0", _packetID)
            End Using
-           Return DirectCast(_t, IEnumerable(Of RequestPacketNotes))
+           Return _t
        End Function
        Public Function GetRequestPacketNotesByRequestPacketNoteID(_RequestPacketNotesID As Integer) As IEnumerable(Of RequestPacketNotes)
            Dim _t As IEnumerable(Of RequestPacketNotes)
@@ -808,7 +808,7 @@ Public Class RequestPacketContracts
                Dim rep = ctx.GetRepository(Of RequestPacketNotes)()
                _t = rep.Get(_RequestPacketNotesID)
            End Using
-           Return DirectCast(_t, IEnumerable(Of RequestPacketNotes))
+           Return _t
        End Function
 
        ''' <summary>
@@ -978,7 +978,7 @@ Public Class RequestPacketContracts
                Dim rep = ctx.GetRepository(Of RequestPacket)()
                _t = rep.GetById(_PacketID)
            End Using
-           Return DirectCast(_t, RequestPacket)
+           Return _t
        End Function
 
        Public Function GetRequestPacketGetFiltered(_status As String, _state As String, _name As String, _city As String, _email As String) As IEnumerable(Of RequestPacket)
